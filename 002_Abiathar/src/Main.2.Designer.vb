@@ -1,0 +1,51 @@
+Partial Class Main
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents MenuMain As System.Windows.Forms.MenuStrip
+    Friend WithEvents FileToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents OpenToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SaveToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CloseToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExitToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PlaneToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents BackgroundToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents EditingToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents VisibleToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents HiddenToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ForegroundToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents EditingToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents VisibleToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents HiddenToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents InfoplaneToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents EditingToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents VisibleToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents HiddenToolStripMenuItem2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AToolStripMenuItem As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ReadonlyToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FullEditingToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents StatusStrip As System.Windows.Forms.StatusStrip
+    Friend WithEvents LabelVersion As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents LabelLevelName As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents LevelToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AddToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DeleteToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents BToolStripMenuItem As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents LabelTileBackground As System.Windows.Forms.Label
+    Friend WithEvents LabelTileForeground As System.Windows.Forms.Label
+    Friend WithEvents LabelTileInfoplane As System.Windows.Forms.Label
+    Friend WithEvents GatherToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TilesetToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents BackgroundToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ForegroundToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents InfoplaneToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CToolStripMenuItem As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents AssimilateInfoplaneToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TileBackground As System.Windows.Forms.PictureBox
+    Friend WithEvents TileForeground As System.Windows.Forms.PictureBox
+    Friend WithEvents TileInfoplane As System.Windows.Forms.PictureBox
+    Friend WithEvents LevelViewToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LabelBackgroundStatus As Label
+    Friend WithEvents LabelForegroundStatus As Label
+    Friend WithEvents LabelInfoplaneStatus As Label
+    Friend WithEvents PropertiesToolStripMenuItem As ToolStripMenuItem
+End Class

@@ -1,0 +1,49 @@
+Partial Class Main
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents CopyToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExtensionsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents FileEmitterToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CacheAllToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ImportToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExportToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ViewToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ZoomInToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ZoomOutToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DToolStripMenuItem As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents GridToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents HideLockedToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ReloadToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LinksToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents CurrentTileToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RenderAllToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LabelCurTool As System.Windows.Forms.Label
+    Friend WithEvents LabelToolData As System.Windows.Forms.Label
+    Friend WithEvents ToolsTilesetToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents EditToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents AutoToolCancelToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents UndoToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents RedoToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents HighSpeedModeToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TilePropertiesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DetachToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PanelTiles As BufferedPanel
+    Friend WithEvents PanelLevelView As BufferedPanel
+    Friend WithEvents StdViewer As BufferedPanel
+    Friend WithEvents ToolsCombinedToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents LabelCoords As System.Windows.Forms.Label
+    Friend WithEvents PictAuthor As System.Windows.Forms.PictureBox
+    Friend WithEvents LoneEditingToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents HelpToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents DocumentationToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents PCKFThreadToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents KMThreadToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents WritePatchesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents HaveBetaKeyToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TemplatesToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents UnLZEXEToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+End Class
