@@ -4,7 +4,7 @@ Imports System.Net
 Module Main
     Sub Main()
         Try
-            Dim base As String = "https://downloads.example/Abiathar/"
+            Dim base As String = My.Settings.UpdateServer
             Dim client As New WebClient()
             Dim version As String
             If My.Application.CommandLineArgs.Count > 0 Then
@@ -13,9 +13,11 @@ Module Main
                 Dim reader As New StreamReader(client.OpenRead(base + "NewVer.txt"))
                 Dim versions As String() = Split(reader.ReadToEnd(), vbCrLf)
                 version = versions(0)
+                reader.Close()
             End If
             Dim updater As New StreamReader(client.OpenRead(base + version + "/UpdateInstructions.txt"))
             Dim data As String() = Split(updater.ReadToEnd(), vbCrLf)
+            updater.Close()
 
             Console.WriteLine("Got update instructions for version " + version)
             Console.WriteLine("Ensure Abiathar is closed and press Enter to update")
