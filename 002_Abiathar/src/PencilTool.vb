@@ -1,6 +1,3 @@
-Public Interface IUndoNotificationReceiver
-    Sub ActionUndone(ByVal Action As PencilTileUndo)
-End Interface
 Public Class PencilTool
     Inherits StandardAbiatharLevelTool
     Implements IUndoNotificationReceiver

@@ -20,7 +20,7 @@ Public Class SelectedTileRenderTlsplane
     ''' Must run before RenderEphemeral, because drawing reads the view's size and tile positions
     ''' from RenderPlane.
     ''' </summary>
-    Public Sub SetRenderPalette(ByVal Palette As IAbiatharTilesetViewWrapper)
+    Public Sub SetRenderPalette(ByVal Palette As IAbiatharTilesetViewWrapper) Implements ITilesetRenderPlane.SetRenderPalette
         RenderPlane = Palette
         PlaneID = Palette.ID
     End Sub
@@ -34,7 +34,7 @@ Public Class SelectedTileRenderTlsplane
     Public Sub TileViewSettingsChanged() Implements ITilesetRenderPlane.TileViewSettingsChanged
     End Sub
 
-    Public Sub UpdateSelectedTile(ByVal Plane As Byte, ByVal NewSel As UShort)
+    Public Sub UpdateSelectedTile(ByVal Plane As Byte, ByVal NewSel As UShort) Implements ITilesetRenderPlane.UpdateSelectedTile
     End Sub
 
     ''' <summary>
@@ -58,9 +58,9 @@ Public Class SelectedTileRenderTlsplane
                                      Lines.Add(Tuple.Create(True, SelRect.Value.X * PPT, Color))
                                      Lines.Add(Tuple.Create(True, (SelRect.Value.X + 1) * PPT, Color))
                                  End Sub
-        ' The CommitSelection plane shows the selection stored in slot 1, not one under its own
+        ' The combined palette shows the selection stored in slot 1, not one under its own
         ' ID.
-        If PlaneID = Abiathar.Interop.Tileset.CommitSelection Then
+        If PlaneID = Abiathar.Interop.Tileset.ForegroundInfo Then
             CopySelRectToTuple(CrosshairColor, CByte(&H1))
         Else
             ' CByte throws OverflowException if a Tileset value lies outside 0 to 255.

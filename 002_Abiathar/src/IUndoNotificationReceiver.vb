@@ -1,0 +1,3 @@
+Public Interface IUndoNotificationReceiver
+    Sub ActionUndone(ByVal Action As PencilTileUndo)
+End Interface
