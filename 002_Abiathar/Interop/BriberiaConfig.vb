@@ -13,14 +13,28 @@ Public Class BriberiaConfig
     ''' </summary>
     Public Sub Load(FileName As String)
         If Not IO.File.Exists(FileName) Then Exit Sub
-        ReadValue(XDocument.Load(FileName).Root, Me.GetType(), Me)
+        LoadXml(XDocument.Load(FileName).Root)
     End Sub
+
+    ''' <summary>
+    ''' Reads the element's data into this object, as Load reads a file
+    ''' </summary>
+    Public Sub LoadXml(Element As XElement)
+        ReadValue(Element, Me.GetType(), Me)
+    End Sub
+
+    ''' <summary>
+    ''' This object's data as an element of the name, as Save writes it; a file can hold several, such as a project's sections
+    ''' </summary>
+    Public Function ToXml(Name As String) As XElement
+        Return WriteValue(Name, Me, False)
+    End Function
 
     ''' <summary>
     ''' Writes every field but those marked BriberiaConfLoadOnly
     ''' </summary>
     Public Sub Save(FileName As String)
-        WriteValue(Me.GetType().Name, Me, False).Save(FileName)
+        ToXml(Me.GetType().Name).Save(FileName)
     End Sub
 
     ''' <summary>

@@ -33,6 +33,14 @@ Public Class AbiatharCoreConfig
         Public PropsBottom As Integer = &HC8AB1234
         Public PropsExtra As Integer = &HC9991777
         Public Selection As Integer = &HAA880088
+        Public PropsForeground As Integer = &HC8FF00FF
+        Public Find As Integer = &H80FFFF00
+        Public MouseoverTileHighlight As Integer = &H60FFFFFF
+        Public ActiveBackground As Integer = &HFF00C000
+        Public ActiveForeground As Integer = &HFF0080FF
+        Public ActiveInfoplane As Integer = &HFFFF8000
+        Public ActiveStatus As Integer = &HFF000000
+        Public Background As Integer = &HFF808080
     End Class
     Public Colors As New ColorConfig
 
@@ -42,6 +50,7 @@ Public Class AbiatharCoreConfig
         Public DowngradeLocked As Boolean = False
         Public CacheAll As Boolean = False
         Public BetaTester As Boolean = False
+        Public DebugCrash As Boolean = False
     End Class
 
     Public ShowAdvancedMenuOptions As New AdvSettingConfig
@@ -76,6 +85,7 @@ Public Class AbiatharCoreConfig
         Public LoneEditing As Boolean = False
         Public AssimilateInfoplane As Boolean = False
         Public SimultaneousTileset As Boolean = False
+        Public ContextualHelp As Boolean = True
     End Class
 
     Public DefaultView As New DefaultViewConfig
@@ -86,5 +96,41 @@ Public Class AbiatharCoreConfig
     Public FreeScroll As Boolean = True
     Public DefaultLevelToolID As Integer = 0
     Public DefaultTilesetToolID As Integer = 0
+
+    ''' <summary>
+    ''' Drags become clicks as each tool asks
+    ''' </summary>
+    Public UseDrag As Boolean = True
+    ''' <summary>
+    ''' Plane keys work as in TED5
+    ''' </summary>
+    Public NostalgicPlaneControl As Boolean = False
+    Public ShowDidYouKnow As Boolean = True
+    Public ShowPlaneNameLabels As Boolean = True
+    Public SnapToSelTiles As Boolean = True
+    Public ArrowScrollMul As Byte = 1
+    Public MouseScrollDetScale As Byte = 1
+    Public FindHighlightTranslucent As Boolean = True
+    Public CheckNonzeroAnimOffset As Boolean = True
+    Public AdvancedSideTileinfo As Boolean = False
+    Public SimpleFloodFill As Boolean = False
+    Public PathPlotterPreview As Boolean = True
+    Public CountItemInstancesByType As Boolean = False
+    Public AlwaysShowTlsCrosshairs As Boolean = False
+    Public QueryImfType As Boolean = False
+    Public VeriMapsCertPath As String = ""
+
+    Public Class BitmapExportConfig
+        Inherits BriberiaConfig
+        Public ClipLevelBorders As Boolean = False
+        Public PreserveZoomLevel As Boolean = False
+        Public SuppressConfirm As Boolean = False
+        ''' <summary>
+        ''' The file name to export to without asking (%l level name, %n level number, %p editor folder, %d project folder, %f project file name); empty to ask
+        ''' </summary>
+        Public AutoFilename As String = ""
+    End Class
+
+    Public BitmapExporter As New BitmapExportConfig
 
 End Class

@@ -926,7 +926,7 @@ Public Class AbiatharProfilesConfig
         ' This rename has to come before the later blocks, which look profiles up by the name
         ' "Keen Dreams". Profile.Defaults.AdaptVersion is called only in this block, for configs
         ' older than this version.
-        If LastVersion < Versioning.VersionID.v2017Apr03 Then
+        If LastVersion < Versioning.VersionID.V2Point6 Then
             For Each Profile In Profiles
                 If Profile.Name = "Dreams" Then
                     Profile.Name = "Keen Dreams"
@@ -946,7 +946,7 @@ Public Class AbiatharProfilesConfig
         ' Adds the default Bio Menace profile objects themselves to this config. Because this
         ' block runs before the next ones, those profiles also match by name below and receive
         ' their own default values again.
-        If LastVersion < Versioning.VersionID.v2018Jan02 Then
+        If LastVersion < Versioning.VersionID.V2Point8Beta1 Then
             InitDefaultConfig.Invoke()
             For Each Profile In KDDefaultConfig.Profiles
                 If Profile.Name.StartsWith("Bio Menace") Then
@@ -957,7 +957,7 @@ Public Class AbiatharProfilesConfig
 
         ' Profiles are matched by name, so a profile the user renamed keeps its saved audio and
         ' patch settings.
-        If LastVersion < Versioning.VersionID.v2018Feb00 Then
+        If LastVersion < Versioning.VersionID.V2Point8Point3 Then
             InitDefaultConfig.Invoke()
             For Each Profile In Profiles
                 Dim DefaultEntry = KDDefaultConfig.Profiles.Find(Function(prof) prof.Name = Profile.Name)
@@ -968,7 +968,7 @@ Public Class AbiatharProfilesConfig
             Next
         End If
 
-        If LastVersion < Versioning.VersionID.v2018Feb11 Then
+        If LastVersion < Versioning.VersionID.V2Point8Point5 Then
             InitDefaultConfig.Invoke()
             Dim KeenDreamsEntry As ProfileConfigEntry = Profiles.Find(Function(pe) pe.Name = "Keen Dreams")
             ' The default config always holds a "Keen Dreams" profile, so only the saved one is
@@ -980,7 +980,7 @@ Public Class AbiatharProfilesConfig
             End If
         End If
 
-        If LastVersion < Versioning.VersionID.v2018May01 Then
+        If LastVersion < Versioning.VersionID.V2Point9Point1 Then
             InitDefaultConfig.Invoke()
             Dim KeenDreamsEntry As ProfileConfigEntry = Profiles.Find(Function(pe) pe.Name = "Keen Dreams")
             If KeenDreamsEntry IsNot Nothing Then
@@ -990,7 +990,7 @@ Public Class AbiatharProfilesConfig
             End If
         End If
 
-        If LastVersion < Versioning.VersionID.v2018Jun22 Then
+        If LastVersion < Versioning.VersionID.V2Point10 Then
             InitDefaultConfig.Invoke()
 
             ' NetKeen's audio is reset on its own here. After that, every profile matched by name
@@ -1010,7 +1010,7 @@ Public Class AbiatharProfilesConfig
             Next
         End If
 
-        If LastVersion < Versioning.VersionID.v2018Nov01 Then
+        If LastVersion < Versioning.VersionID.V2Point11 Then
             InitDefaultConfig.Invoke()
 
             Dim K5Entry As ProfileConfigEntry = Profiles.Find(Function(pe) pe.Name = "Keen 5")

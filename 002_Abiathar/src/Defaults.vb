@@ -34,52 +34,52 @@ Friend Module DefaultResxLookup
                     .Add(DefaultFile.MapHead, New MemoryStream(My.Resources.D_MAPHEAD))
                     .Add(DefaultFile.MapDict, New MemoryStream(My.Resources.D_MAPDICT))
                     .Add(DefaultFile.GameMaps, New MemoryStream(My.Resources.D_GAMEMAPS))
-                    .Add(DefaultFile.Tiles, New MemoryStream(My.Resources.D_TILES))
-                    .Add(DefaultFile.Patch, New MemoryStream(My.Resources.KDRPATCH))
+                    .Add(DefaultFile.TileInfo, New MemoryStream(My.Resources.D_TILES))
+                    .Add(DefaultFile.CKPatch, New MemoryStream(My.Resources.KDRPATCH))
                     .Add(DefaultFile.Audio, New MemoryStream(My.Resources.D_AUDIO))
-                    .Add(DefaultFile.Head_Audio, New MemoryStream(My.Resources.D_AUDIOHED))
-                    .Add(DefaultFile.Head_AudioDict, New MemoryStream(My.Resources.D_AUDIODCT))
-                    .Add(DefaultFile.Head_UBMP, New MemoryStream(My.Resources.D_UBMP))
-                    .Add(DefaultFile.Head_MBMP, New MemoryStream(My.Resources.D_MBMP))
+                    .Add(DefaultFile.AudioHed, New MemoryStream(My.Resources.D_AUDIOHED))
+                    .Add(DefaultFile.AudioDct, New MemoryStream(My.Resources.D_AUDIODCT))
+                    .Add(DefaultFile.UnmaskedBmp, New MemoryStream(My.Resources.D_UBMP))
+                    .Add(DefaultFile.MaskedBmp, New MemoryStream(My.Resources.D_MBMP))
                     .Add(DefaultFile.EgaDict, New MemoryStream(My.Resources.D_EGADICT))
                 End With
             Case Interop.AbiatharStandardEpisode._4
                 With res.File
                     .Add(DefaultFile.MapHead, New MemoryStream(My.Resources._4_MAPHEAD))
                     .Add(DefaultFile.GameMaps, New MemoryStream(My.Resources._4_GAMEMAPS))
-                    .Add(DefaultFile.Tiles, New MemoryStream(My.Resources._4_TILES))
-                    .Add(DefaultFile.Patch, New MemoryStream(My.Resources.CK4PATCH))
+                    .Add(DefaultFile.TileInfo, New MemoryStream(My.Resources._4_TILES))
+                    .Add(DefaultFile.CKPatch, New MemoryStream(My.Resources.CK4PATCH))
                     .Add(DefaultFile.Audio, New MemoryStream(My.Resources._4_AUDIO))
-                    .Add(DefaultFile.Head_Audio, New MemoryStream(My.Resources._4_AUDIOHED))
-                    .Add(DefaultFile.Head_AudioDict, New MemoryStream(My.Resources._4_AUDIODCT))
-                    .Add(DefaultFile.Head_UBMP, New MemoryStream(My.Resources._4_UBMP))
-                    .Add(DefaultFile.Head_MBMP, New MemoryStream(My.Resources._4_MBMP))
+                    .Add(DefaultFile.AudioHed, New MemoryStream(My.Resources._4_AUDIOHED))
+                    .Add(DefaultFile.AudioDct, New MemoryStream(My.Resources._4_AUDIODCT))
+                    .Add(DefaultFile.UnmaskedBmp, New MemoryStream(My.Resources._4_UBMP))
+                    .Add(DefaultFile.MaskedBmp, New MemoryStream(My.Resources._4_MBMP))
                     .Add(DefaultFile.EgaDict, New MemoryStream(My.Resources._4_EGADICT))
                 End With
             Case Interop.AbiatharStandardEpisode._5
                 With res.File
                     .Add(DefaultFile.MapHead, New MemoryStream(My.Resources._5_MAPHEAD))
                     .Add(DefaultFile.GameMaps, New MemoryStream(My.Resources._5_GAMEMAPS))
-                    .Add(DefaultFile.Tiles, New MemoryStream(My.Resources._5_TILES))
-                    .Add(DefaultFile.Patch, New MemoryStream(My.Resources.CK5PATCH))
+                    .Add(DefaultFile.TileInfo, New MemoryStream(My.Resources._5_TILES))
+                    .Add(DefaultFile.CKPatch, New MemoryStream(My.Resources.CK5PATCH))
                     .Add(DefaultFile.Audio, New MemoryStream(My.Resources._5_AUDIO))
-                    .Add(DefaultFile.Head_Audio, New MemoryStream(My.Resources._5_AUDIOHED))
-                    .Add(DefaultFile.Head_AudioDict, New MemoryStream(My.Resources._5_AUDIODCT))
-                    .Add(DefaultFile.Head_UBMP, New MemoryStream(My.Resources._5_UBMP))
-                    .Add(DefaultFile.Head_MBMP, New MemoryStream(My.Resources._5_MBMP))
+                    .Add(DefaultFile.AudioHed, New MemoryStream(My.Resources._5_AUDIOHED))
+                    .Add(DefaultFile.AudioDct, New MemoryStream(My.Resources._5_AUDIODCT))
+                    .Add(DefaultFile.UnmaskedBmp, New MemoryStream(My.Resources._5_UBMP))
+                    .Add(DefaultFile.MaskedBmp, New MemoryStream(My.Resources._5_MBMP))
                     .Add(DefaultFile.EgaDict, New MemoryStream(My.Resources._5_EGADICT))
                 End With
             Case Interop.AbiatharStandardEpisode._6
                 With res.File
                     .Add(DefaultFile.MapHead, New MemoryStream(My.Resources._6_MAPHEAD))
                     .Add(DefaultFile.GameMaps, New MemoryStream(My.Resources._6_GAMEMAPS))
-                    .Add(DefaultFile.Tiles, New MemoryStream(My.Resources._6_TILES))
-                    .Add(DefaultFile.Patch, New MemoryStream(My.Resources.CK6PATCH))
+                    .Add(DefaultFile.TileInfo, New MemoryStream(My.Resources._6_TILES))
+                    .Add(DefaultFile.CKPatch, New MemoryStream(My.Resources.CK6PATCH))
                     .Add(DefaultFile.Audio, New MemoryStream(My.Resources._6_AUDIO))
-                    .Add(DefaultFile.Head_Audio, New MemoryStream(My.Resources._6_AUDIOHED))
-                    .Add(DefaultFile.Head_AudioDict, New MemoryStream(My.Resources._6_AUDIODCT))
-                    .Add(DefaultFile.Head_UBMP, New MemoryStream(My.Resources._6_UBMP))
-                    .Add(DefaultFile.Head_MBMP, New MemoryStream(My.Resources._6_MBMP))
+                    .Add(DefaultFile.AudioHed, New MemoryStream(My.Resources._6_AUDIOHED))
+                    .Add(DefaultFile.AudioDct, New MemoryStream(My.Resources._6_AUDIODCT))
+                    .Add(DefaultFile.UnmaskedBmp, New MemoryStream(My.Resources._6_UBMP))
+                    .Add(DefaultFile.MaskedBmp, New MemoryStream(My.Resources._6_MBMP))
                     .Add(DefaultFile.EgaDict, New MemoryStream(My.Resources._6_EGADICT))
                 End With
         End Select
@@ -128,7 +128,7 @@ Friend Module DefaultResxLookup
             .Add(DefaultFile.MapDict, Config.SuggestNames.MapDict)
             .Add(DefaultFile.GameMaps, Config.SuggestNames.GameMaps)
             ' The Tiles entry takes the TileInfo suggestions.
-            .Add(DefaultFile.Tiles, Config.SuggestNames.TileInfo)
+            .Add(DefaultFile.TileInfo, Config.SuggestNames.TileInfo)
         End With
         Return res
     End Function

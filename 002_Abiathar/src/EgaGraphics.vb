@@ -12,13 +12,13 @@ Public Class EgaGraphics
     ''' Table needs at least 16 hex strings without a leading "#", or indexing throws. Nothing
     ''' returns the default palette and leaves the tiles untouched.
     ''' </summary>
-    Public Function SetupRemap(ByVal Table As Generic.List(Of String)) As Generic.Dictionary(Of Byte, Generic.Tuple(Of Byte, Byte, Byte, Byte))
+    Public Function SetupRemap(ByVal Table As Generic.List(Of String)) As Generic.Dictionary(Of Byte, Tuple(Of Byte, Byte, Byte, Byte))
         If Table Is Nothing Then Return SixteenColorBitmap.DefaultPalette
-        Dim newPal As New Generic.Dictionary(Of Byte, Generic.Tuple(Of Byte, Byte, Byte, Byte))
+        Dim newPal As New Generic.Dictionary(Of Byte, Tuple(Of Byte, Byte, Byte, Byte))
         For i = 0 To 15
             ' For example "FF0000" becomes R 255, G 0, B 0; the fourth byte is stored as 0.
             Dim tmpColor As Color = Drawing.ColorTranslator.FromHtml("#" & Table(i))
-            newPal.Add(i, New Generic.Tuple(Of Byte, Byte, Byte, Byte)(tmpColor.R, tmpColor.G, tmpColor.B, 0))
+            newPal.Add(i, New Tuple(Of Byte, Byte, Byte, Byte)(tmpColor.R, tmpColor.G, tmpColor.B, 0))
         Next
         ' Every tile and mask tile shares this one dictionary, so editing it later changes them
         ' all.
@@ -58,7 +58,7 @@ Public Class EgaGraphics
         For row = 1 To 16
             For column = 1 To 16
                 Dim col As Color
-                Dim pixel As Generic.Tuple(Of Byte, Byte, Byte, Byte) = Tile.Color(column - 1, row - 1)
+                Dim pixel As Tuple(Of Byte, Byte, Byte, Byte) = Tile.Color(column - 1, row - 1)
                 With pixel
                     If Tile.Masked(column - 1, row - 1) = False Then
                         col = Color.FromArgb(255, .Item1, .Item2, .Item3)

@@ -187,9 +187,9 @@ Partial Public Class Main
         Public ReadOnly Property CurTileset As Interop.IAbiatharTilesetViewWrapper Implements Interop.IAbiatharState.CurTileset
             Get
                 Dim _ShowingTileset As Interop.Tileset = CType(ShowTileset, Interop.Tileset)
-                ' With the infoplane combined, the background palette is reported as the infoplane
-                ' palette. ShowingTileset at 433 uses the same rule.
-                If _ShowingTileset = Interop.Tileset.Background Then If CombineInfoplane = True Then _ShowingTileset = Interop.Tileset.Infoplane
+                ' With the infoplane combined, the foreground palette is reported as the combined
+                ' palette. ShowingTileset uses the same rule.
+                If _ShowingTileset = Interop.Tileset.Foreground Then If CombineInfoplane = True Then _ShowingTileset = Interop.Tileset.ForegroundInfo
                 Return New TilePaletteWrapper(_ShowingTileset)
             End Get
         End Property
@@ -307,7 +307,7 @@ Partial Public Class Main
                 Else
                     ' Exactly three planes are required. Individual planes may be Nothing.
                     If value.Length <> 3 Then Throw New ArgumentException("Clipboard must have 3 planes")
-                    CurrentClipboard = DirectCast(Array.CreateInstance(GetType(UInt16(,)), 3), UInt16(,)())
+                    CurrentClipboard = DirectCast(Array.CreateInstance(GetType(UInt16(,)), 3), UInt16()(,))
                     For i = 0 To 2
                         If value(i) IsNot Nothing Then CurrentClipboard(i) = CType(value(i).Clone, UInt16(,))
                     Next
@@ -476,8 +476,8 @@ Partial Public Class Main
             Public ReadOnly Property ShowingTileset As Tileset? Implements IViewState.ShowingTileset
                 Get
                     If HasDetachedTileset = True Or Main.ShowingTileset = True Then
-                        If ShowTileset = Interop.Tileset.Background And CombineInfoplane = True Then
-                            Return Interop.Tileset.Infoplane
+                        If ShowTileset = Interop.Tileset.Foreground And CombineInfoplane = True Then
+                            Return Interop.Tileset.ForegroundInfo
                         Else
                             Return CType(Main.ShowTileset, Interop.Tileset)
                         End If

@@ -14,7 +14,7 @@ Partial Public Class Main
             Implements IViewState
 
             Public Sub ZipToPoint(X As Integer, Y As Integer, StoreAsLast As Boolean) Implements IViewState.ZipToPoint
-                Dim LevelView As LevelViewSettings = LevelViewStates(CurLevelID)
+                Dim LevelView As LevelViewSettings = LevelViewStates(Main.CurLevelID)
                 ' With a detached tileset the level panel is measured, otherwise the standard
                 ' viewer, so cursor position and centre refer to the panel the level is drawn
                 ' in.
@@ -150,7 +150,7 @@ Partial Public Class Main
                 Get
                     Select Case Rep
                         Case Tileset.Background : Return Main.FileConfig.EgaSettings.BackTileCount
-                        Case Tileset.ForegroundInfo
+                        Case Tileset.Foreground
                             Dim ParentCount As Integer = Main.FileConfig.EgaSettings.ForeTileCount
                             Dim ExclusionCount As Integer
                             ' Without an infoplane bitmap, the first LastKnownInfoplane
@@ -162,7 +162,7 @@ Partial Public Class Main
                                 Else ExclusionCount = 0
                             Return ParentCount - ExclusionCount
                         Case Tileset.Infoplane : Return LastKnownInfoplane
-                        Case Tileset.Foreground : Return Main.FileConfig.EgaSettings.ForeTileCount
+                        Case Tileset.ForegroundInfo : Return Main.FileConfig.EgaSettings.ForeTileCount
                         Case Else : Return 0
                     End Select
                 End Get
@@ -184,7 +184,7 @@ Partial Public Class Main
 
                     ' This shifts the palette index back to a real foreground tile number,
                     ' undoing the exclusion made in TileCount.
-                    If Rep = Tileset.ForegroundInfo And Graphics.InfoplaneBmp Is Nothing _
+                    If Rep = Tileset.Foreground And Graphics.InfoplaneBmp Is Nothing _
                     Then Return RealIndex + LastKnownInfoplane _
                     Else Return RealIndex
                 End Get
@@ -209,10 +209,10 @@ Partial Public Class Main
             Public Function Includes(Plane As Byte) As Boolean _
             Implements IAbiatharTilesetViewWrapper.Includes
 
-                If Rep = Tileset.ForeGround Then
-                    ' The foreground palette serves both planes 1 and 2. Every other palette
+                If Rep = Tileset.ForegroundInfo Then
+                    ' The combined palette serves both planes 1 and 2. Every other palette
                     ' matches only the plane equal to its own value.
-                    Return Rep = Tileset.ForeGround And Plane > 0 And Plane < 3
+                    Return Rep = Tileset.ForegroundInfo And Plane > 0 And Plane < 3
                 Else
                     Return Plane = Rep
                 End If
@@ -230,7 +230,7 @@ Partial Public Class Main
 
                     ' This is the inverse of TileIDAt: info-tile numbers are shifted down to
                     ' palette indices before the row and column are found.
-                    If ID = Tileset.ForeGroundInfo And Graphics.InfoplaneBmp Is Nothing _
+                    If ID = Tileset.Foreground And Graphics.InfoplaneBmp Is Nothing _
                     Then If Tile >= Main.LastKnownInfoplane _
                     Then Tile -= Main.LastKnownInfoplane _
                     Else Return Nothing
@@ -258,7 +258,7 @@ Partial Public Class Main
             Implements IAbiatharTilesetViewWrapper.ViewStart
 
                 Get
-                    If ID = Tileset.ForeGroundInfo And Graphics.InfoplaneBmp Is Nothing _
+                    If ID = Tileset.Foreground And Graphics.InfoplaneBmp Is Nothing _
                     Then Return LastKnownInfoplane _
                     Else Return 0
                 End Get

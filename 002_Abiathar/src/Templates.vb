@@ -42,7 +42,7 @@ Public Class Templates
         ' These are cleared after saving so they no longer refer to the config from before this
         ' dialog.
         DependencyGatherer.ProfConf = Nothing
-        DependencyWizard.ProfilesConfig = Nothing
+        DependencyGatherer.ProfConf = Nothing
 
         Me.Close()
     End Sub
@@ -128,10 +128,10 @@ Public Class Templates
         P.Name = S
         P.SuggestNames = New AbiatharProfilesConfig.ProfileConfigEntry.ProfileConfigNameSet
         ' These are cleared after Defaults is assigned, so the template keeps settings but no map,
-        ' graphics or Metamap data.
+        ' graphics or tile info loading data.
         P.Defaults.MapFiles = Nothing
         P.Defaults.GraphicsFiles = Nothing
-        P.Defaults.Metamap = Nothing
+        P.Defaults.TileInfoLoader = Nothing
 
         ProfConf.Profiles.Add(P)
         UpdateList()

@@ -25,9 +25,9 @@ Public Class TileTweakTool : Inherits StandardAbiatharLevelTool
             For count = 0 To 2
                 ' Read before writing so the undo record and the dirty mark carry the value being
                 ' replaced.
-                Dim oldTile = CurLevel(X, Y, CByte(count))
+                Dim oldTile = CurLevel.Data(X, Y, CByte(count))
                 If Response.PlaneStates(count) = 0 Then
-                    CurLevel(X, Y, CByte(count)) = Response.SelTiles(count)
+                    CurLevel.Data(X, Y, CByte(count)) = Response.SelTiles(count)
                     Response.ViewState.MarkTileDirty(Response.CurLevelID, CByte(count), X, Y, Response.SelTiles(count), oldTile)
                     ' Tuple order is X, Y, plane, new tile, old tile. AddModTile elsewhere takes
                     ' the old tile before the new one.
@@ -42,7 +42,7 @@ Public Class TileTweakTool : Inherits StandardAbiatharLevelTool
         Else
             For count = 0 To 2
                 If Response.PlaneStates(count) = 0 Then
-                    Response.SelTiles(count) = CurLevel(X, Y, CByte(count))
+                    Response.SelTiles(count) = CurLevel.Data(X, Y, CByte(count))
                     Response.NotifySelTileChange(CByte(count))
                 End If
             Next

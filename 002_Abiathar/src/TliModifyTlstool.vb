@@ -301,7 +301,7 @@ Partial Public Class TliModifyTlstool
                     Dim ShowSummary As Boolean = True
                     ' Returning True stops the inspection. Yes jumps to the tile and suppresses
                     ' the summary. No continues. Cancel stops.
-                    Dim Inspector As New TileMessageFunc(Of UInt16, String, Boolean)(Function(TileID As UInt16, Message As String) As Boolean
+                    Dim Inspector As New Func(Of UInt16, String, Boolean)(Function(TileID As UInt16, Message As String) As Boolean
                                                                                          IssueFound = True
                                                                                          Dim Pos As Nullable(Of Point) = CurPalette.TilePos(TileID)
                                                                                          If Pos.HasValue Then
@@ -325,12 +325,12 @@ Partial Public Class TliModifyTlstool
                                                                                              End If
                                                                                          End If
                                                                                      End Function)
-                    Dim GetTileOffset As New TileIdFunc(Of Integer, SByte)(Function(TileID As Integer) As SByte
+                    Dim GetTileOffset As New Func(Of Integer, SByte)(Function(TileID As Integer) As SByte
                                                                                Return If(CurPalette.ID <> Interop.Tileset.Background,
                                                                                          Interop.TileinfoHelper.AnimOffset(Response.TileinfoAccessor.ForegroundTileProp(TileID)),
                                                                                          Interop.BackgroundAnimHelper.AnimOffset(Response.TileinfoAccessor.BackgroundTileProp(TileID)))
                                                                            End Function)
-                    Dim GetTileTime As New TileIdFunc(Of Integer, Byte)(Function(TileID As Integer) As Byte
+                    Dim GetTileTime As New Func(Of Integer, Byte)(Function(TileID As Integer) As Byte
                                                                             Return If(CurPalette.ID <> Interop.Tileset.Background,
                                                                                       Interop.TileinfoHelper.AnimTime(Response.TileinfoAccessor.ForegroundTileProp(TileID)),
                                                                                       Interop.BackgroundAnimHelper.AnimTime(Response.TileinfoAccessor.BackgroundTileProp(TileID)))

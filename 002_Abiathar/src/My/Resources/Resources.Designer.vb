@@ -997,6 +997,16 @@ Namespace My.Resources
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
+        Friend ReadOnly Property ToolTweak() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("ToolTweak", resourceCulture)
+                Return CType(obj, System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        '''<summary>
+        '''  Looks up a localized resource of type System.Drawing.Bitmap.
+        '''</summary>
         Friend ReadOnly Property ToolRowInsert() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("ToolRowInsert", resourceCulture)

@@ -1,0 +1,580 @@
+Imports FMod
+Imports Abiathar.Interop
+Imports System.Xml.Linq
+
+Partial Public Class Main
+    ''' <summary>The selected tile of each plane, and what it was at the last RerenderSelTiles</summary>
+    Public Shared SelTile(2) As UShort, LastSelTiles(2) As UShort
+    ''' <summary>Ten favourite tiles per plane; slot 0 holds the previous selection</summary>
+    Public Shared MiniPalettes(2, 9) As UShort
+    Public Shared CurLevel As GalaxyLevel
+    ''' <summary>The palette shown (a Tileset value, 0 to 2)</summary>
+    Public Shared ShowTileset As Byte
+    Public Shared ShowGrid, RenderLinks, ShowTileinfo, HighlightCurTile As Boolean
+    Public Shared PixelsPerTile As Integer = 32
+    Public Shared TlsPixelsPerTile As Integer = 32
+    Public Shared ReadOnly ZoomLevels As Short() = {4, 8, 12, 16, 24, 32, 48, 64}
+    Public Shared LoadedTools As New List(Of IAbiatharLevelTool)
+    Public Shared LoadedTileTools As New List(Of IAbiatharTilesetTool)
+
+    ''' <summary>
+    ''' The open project's "Core" configuration section, Nothing with no project
+    ''' </summary>
+    Public Shared ReadOnly Property FileConfig As AbiatharFileConfig
+        Get
+            If AbiatharFile Is Nothing Then Return Nothing
+            Return CType(AbiatharFile.Config("Core"), AbiatharFileConfig)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' A number in hexadecimal, padded to Digits, or in decimal
+    ''' </summary>
+    Public Shared Function HexNum(ByVal Value As Integer, ByVal Digits As Integer, ByVal UseHex As Boolean) As String
+        Return If(UseHex, Hex(Value).PadLeft(Digits, "0"c), CStr(Value))
+    End Function
+
+    ''' <summary>
+    ''' Hands the event to every event-bus handler whose parameter type it is, in the order they were registered
+    ''' </summary>
+    Public Shared Sub DoEventBus(ByVal Evt As Object)
+        If EventBusStops Is Nothing Then Return
+        For Each BusStop In EventBusStops.ToList()
+            If BusStop.Item2.IsInstanceOfType(Evt) Then BusStop.Item1.Invoke(BusStop.Item3, {Evt})
+        Next
+    End Sub
+
+#Region "Tiles"
+    ''' <summary>
+    ''' A tile's picture, from the project's graphics, kept in TileCache; a blank tile without graphics
+    ''' </summary>
+    Public Shared Function GetCachedTile(ByVal Plane As Byte, ByVal Tile As UShort) As Bitmap
+        If TileCache Is Nothing Then TileCache = {New Dictionary(Of UShort, Bitmap), New Dictionary(Of UShort, Bitmap), New Dictionary(Of UShort, Bitmap)}
+        Dim Image As Bitmap = Nothing
+        If TileCache(Plane).TryGetValue(Tile, Image) Then Return Image
+        If Graphics IsNot Nothing Then Image = Graphics.GetTileImage(Plane, Tile)
+        If Image Is Nothing Then Image = New Bitmap(16, 16)
+        TileCache(Plane)(Tile) = Image
+        Return Image
+    End Function
+
+    ''' <summary>
+    ''' Shows the selected tiles in their bays
+    ''' </summary>
+    Public Shared Sub UpdateSelTiles()
+        Dim Bays As PictureBox() = {My.Forms.Main.TileBackground, My.Forms.Main.TileForeground, My.Forms.Main.TileInfoplane}
+        Dim Labels As Label() = {My.Forms.Main.LabelBackground, My.Forms.Main.LabelForeground, My.Forms.Main.LabelInfoplane}
+        For Plane As Byte = 0 To 2
+            Bays(Plane).Image = GetCachedTile(Plane, SelTile(Plane))
+            Bays(Plane).SizeMode = PictureBoxSizeMode.Zoom
+            Labels(Plane).Text = HexNum(SelTile(Plane), 4, GeneralConfig.UseHexadecimalDisplay.SelectedTile)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Left: shows the plane's palette. Right: asks for a tile ID for the plane's bay (the infoplane's through the
+    ''' Infoplane Helper unless FromMenu)
+    ''' </summary>
+    Public Sub TilePaletteRequested(ByVal Button As MouseButtons, ByVal Plane As Integer, ByVal FromMenu As Boolean)
+        If Levels Is Nothing Then Return
+        If Button = MouseButtons.Left Then
+            ShowTile(CShort(Plane))
+            Return
+        End If
+        Dim Helper As Boolean = Plane = 2 And Not FromMenu
+        If Helper Then Infoplane.Setup(SelTile(Plane)) Else SetTileID.NumValue.Value = SelTile(Plane)
+        If If(Helper, Infoplane.ShowDialog(Me), SetTileID.ShowDialog(Me)) = DialogResult.OK Then
+            SelTile(Plane) = If(Helper, Infoplane.RecompValue(), CUShort(SetTileID.NumValue.Value))
+            WireupStateWrapper.NotifySelTileChange(Plane)
+            WireupStateWrapper.ViewState.RerenderSelTiles()
+        End If
+    End Sub
+#End Region
+
+#Region "Tools"
+    Public Shared Sub SetCurTool(ByVal Tool As IAbiatharLevelTool, ByVal Voluntary As Boolean)
+        If CurTool IsNot Nothing Then CurTool.Canceled(Voluntary, WireupStateWrapper)
+        CurTool = Tool
+        LevelToolData = ""
+        LevelContextHelp = ""
+        DragClickMode = ClickDragTranslationMode.Deactivated
+        If Tool IsNot Nothing AndAlso CurLevel IsNot Nothing Then Tool.StartUse(New LevelWrapper(CurLevel), WireupStateWrapper)
+        UpdateToolInfo()
+    End Sub
+
+    Public Shared Sub SetCurTileTool(ByVal Tool As IAbiatharTilesetTool, ByVal Voluntary As Boolean)
+        If CurTileTool IsNot Nothing Then CurTileTool.Canceled(Voluntary, WireupStateWrapper)
+        CurTileTool = Tool
+        TileToolData = ""
+        TileContextHelp = ""
+        DragClickTileMode = ClickDragTranslationMode.Deactivated
+        If Tool IsNot Nothing AndAlso AbiatharFile IsNot Nothing Then Tool.StartUse(WireupStateWrapper.CurTileset, WireupStateWrapper)
+        UpdateToolInfo()
+    End Sub
+
+    ''' <summary>
+    ''' Shows the current tools, their info texts and their context help
+    ''' </summary>
+    Public Shared Sub UpdateToolInfo()
+        With My.Forms.Main
+            Dim OnPalette As Boolean = ShowingTileset Or FocusTileset
+            .LabelCurTool.Text = If(CurTool Is Nothing, "No tool", CurTool.Name) & " / " & If(CurTileTool Is Nothing, "No tileset tool", CurTileTool.Name)
+            .LabelToolData.Text = If(OnPalette, TileToolData, LevelToolData)
+            .LabelContextTool.Text = If(OnPalette, If(CurTileTool Is Nothing, "", CurTileTool.Name), If(CurTool Is Nothing, "", CurTool.Name))
+            .LabelContextHelp.Text = If(OnPalette, TileContextHelp, LevelContextHelp)
+            For Each Item As ToolStripMenuItem In .ToolsToolStripMenuItem.DropDownItems.OfType(Of ToolStripMenuItem)()
+                Item.Checked = Item.Tag Is CurTool
+            Next
+            For Each Item As ToolStripMenuItem In .ToolsTilesetToolStripMenuItem.DropDownItems.OfType(Of ToolStripMenuItem)()
+                Item.Checked = Item.Tag Is CurTileTool
+            Next
+        End With
+    End Sub
+#End Region
+
+#Region "Levels"
+    ''' <summary>
+    ''' Makes a level current (-1 for none), switching the level tool to it
+    ''' </summary>
+    Public Shared Sub SetCurLevel(ByVal ID As Short)
+        CurLevelID = ID
+        CurLevel = If(ID < 0 OrElse Levels Is Nothing OrElse Not Levels.Levels.ContainsKey(ID), Nothing, Levels.Levels(ID))
+        If CurLevel IsNot Nothing Then
+            If Not LevelViewStates.ContainsKey(ID) Then InitializeLevelDrawingSurfaces(CurLevel, ID)
+            If CurTool IsNot Nothing Then CurTool.SwitchLevel(New LevelWrapper(CurLevel), WireupStateWrapper)
+        End If
+        UpdateLevelLabel()
+        Repaint(True, False, False)
+    End Sub
+
+    Public Shared Sub UpdateLevelLabel()
+        My.Forms.Main.LabelLevelName.Text = If(CurLevel Is Nothing, "No level", "Level " & CurLevelID & ": " & CurLevel.Name)
+    End Sub
+
+    ''' <summary>
+    ''' Lists the levels at the end of the Level menu, the current one checked
+    ''' </summary>
+    Public Shared Sub UpdateLevelsList()
+        Dim Menu As ToolStripItemCollection = My.Forms.Main.LevelToolStripMenuItem.DropDownItems
+        Dim First As Integer = Menu.IndexOf(My.Forms.Main.BToolStripMenuItem) + 1
+        While Menu.Count > First
+            Menu.RemoveAt(First)
+        End While
+        If Levels Is Nothing Then Return
+        For Each ID In Levels.Levels.Keys.OrderBy(Function(k) k)
+            Dim LevelID As Byte = ID
+            Dim Item As New ToolStripMenuItem(ID & ": " & Levels.Levels(ID).Name) With {.Checked = ID = CurLevelID}
+            AddHandler Item.Click, Sub() SetCurLevel(LevelID)
+            Menu.Add(Item)
+        Next
+    End Sub
+#End Region
+
+#Region "Drawing surfaces"
+    ''' <summary>
+    ''' The planes of a level's view: its three tile planes, the tile properties, links, find highlight, selection and
+    ''' paste preview, then what extensions add
+    ''' </summary>
+    Public Shared Function CreateLevelDrawingSurfaces(ByVal Level As IAbiatharLevelWrapper, ByVal OffsetX As Short, ByVal OffsetY As Short) As LevelViewSettings
+        Dim View As New LevelViewSettings With {.OffsetX = OffsetX, .OffsetY = OffsetY, .Planes = New List(Of ILevelRenderPlane)}
+        View.Planes.Add(New TileRenderPlane("Abiathar:Background", 0))
+        View.Planes.Add(New TileRenderPlane("Abiathar:Foreground", 1))
+        View.Planes.Add(New TileRenderPlane("Abiathar:Infoplane", 2))
+        View.Planes.Add(New PropertyRenderPlane())
+        View.Planes.Add(New LinksRenderPlane("Abiathar:Links", Function(Info) FileConfig IsNot Nothing AndAlso Info > FileConfig.InfoplaneTileCount, Function(Info) New Point(Info \ 256, Info Mod 256), 2))
+        View.Planes.Add(New FindRenderPlane())
+        View.Planes.Add(New SelectionRenderPlane())
+        View.Planes.Add(New PastePreviewRenderPlane())
+        DoEventBus(New AbiatharLevelViewStateInitializeEvent(WireupStateWrapper, View.Planes))
+        For Each Plane In View.Planes
+            Help.SetRenderProps(Plane, Level, WireupStateWrapper)
+        Next
+        Return View
+    End Function
+
+    Public Shared Sub InitializeLevelDrawingSurfaces(ByVal Level As GalaxyLevel, ByVal ID As Byte)
+        LevelViewStates(ID) = CreateLevelDrawingSurfaces(New LevelWrapper(Level), 0, 0)
+    End Sub
+
+    ''' <summary>
+    ''' The planes of a palette's view: its tiles, their properties, the selection and the selected tile, then what
+    ''' extensions add
+    ''' </summary>
+    Public Shared Sub InitializeTileDrawingSurfaces(ByVal Palette As Tileset)
+        Dim View As New TilesetViewSettings With {.Planes = New List(Of ITilesetRenderPlane)}
+        View.Planes.Add(New LevelOverlayPlane("Abiathar:Tiles"))
+        View.Planes.Add(New PropertyRenderTlsplane("Abiathar:Properties"))
+        View.Planes.Add(New SelectionRenderTlsplane())
+        View.Planes.Add(New SelectedTileRenderTlsplane())
+        DoEventBus(New AbiatharTileViewStateInitializeEvent(WireupStateWrapper, Palette, View.Planes))
+        For Each Plane In View.Planes
+            Help.SetTileRenderProps(Plane, WireupStateWrapper.TilePalette(Palette), WireupStateWrapper)
+        Next
+        TileViewStates(Palette) = View
+    End Sub
+
+    ''' <summary>The palette on screen: the combined one for the foreground when the infoplane is combined</summary>
+    Private Shared ReadOnly Property CurrentPalette As Tileset
+        Get
+            Return If(ShowTileset = 1 And CombineInfoplane, Tileset.ForegroundInfo, CType(ShowTileset, Tileset))
+        End Get
+    End Property
+
+    Public Shared Function GetCurrentTilesetYOffset() As Integer
+        If TileViewStates Is Nothing OrElse Not TileViewStates.ContainsKey(CurrentPalette) Then Return 0
+        Return TileViewStates(CurrentPalette).OffsetY
+    End Function
+
+    Public Shared Sub SetTilesetYOffset(ByVal Value As Integer)
+        If TileViewStates Is Nothing Then Return
+        If Not TileViewStates.ContainsKey(CurrentPalette) Then InitializeTileDrawingSurfaces(CurrentPalette)
+        TileViewStates(CurrentPalette).OffsetY = Value
+        LockTileViewWindow(False)
+    End Sub
+
+    ''' <summary>The shown palette's scroll position in rows (0 or less)</summary>
+    Public Shared Property TilesetOffsetY As Integer
+        Get
+            Return GetCurrentTilesetYOffset()
+        End Get
+        Set(value As Integer)
+            SetTilesetYOffset(value)
+        End Set
+    End Property
+#End Region
+
+#Region "View"
+    ''' <summary>
+    ''' Keeps the level in view: without free scrolling the level's edges stay at the viewer's edges
+    ''' </summary>
+    Public Shared Sub LockViewWindow()
+        If CurLevel Is Nothing OrElse Not LevelViewStates.ContainsKey(CurLevelID) Then Return
+        Dim View As LevelViewSettings = LevelViewStates(CurLevelID)
+        Dim Across As Integer = My.Forms.Main.StdViewer.Width \ PixelsPerTile, Down As Integer = My.Forms.Main.StdViewer.Height \ PixelsPerTile
+        Dim Slack As Integer = If(GeneralConfig.FreeScroll, Math.Min(Across, Down) \ 2, 0)
+        View.OffsetX = Math.Min(Slack, Math.Max(Math.Min(0, Across - CurLevel.Width) - Slack, View.OffsetX))
+        View.OffsetY = Math.Min(Slack, Math.Max(Math.Min(0, Down - CurLevel.Height) - Slack, View.OffsetY))
+    End Sub
+
+    ''' <summary>
+    ''' Keeps the palette's rows in view
+    ''' </summary>
+    Public Shared Sub LockTileViewWindow(ByVal Force As Boolean)
+        If TileViewStates Is Nothing OrElse Not TileViewStates.ContainsKey(CurrentPalette) OrElse AbiatharFile Is Nothing Then Return
+        Dim Rows As Integer = WireupStateWrapper.TilePalette(CurrentPalette).Height
+        Dim Shown As Integer = My.Forms.Main.StdViewer.Height \ TlsPixelsPerTile
+        With TileViewStates(CurrentPalette)
+            .OffsetY = Math.Min(0, Math.Max(Math.Min(0, Shown - Rows), .OffsetY))
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' Redraws the viewer (and a detached palette), then the selected tiles, and with Full every plane from scratch
+    ''' </summary>
+    Public Shared Sub Repaint(ByVal Viewer As Boolean, ByVal SelTiles As Boolean, ByVal Full As Boolean)
+        If Full Then
+            If LevelViewStates IsNot Nothing Then
+                For Each View In LevelViewStates.Values
+                    View.Planes.ForEach(Sub(p) p.MarkDirty())
+                Next
+            End If
+            If TileViewStates IsNot Nothing Then
+                For Each View In TileViewStates.Values
+                    View.Planes.ForEach(Sub(p) p.MarkDirty())
+                Next
+            End If
+        End If
+        If Viewer Then
+            My.Forms.Main.StdViewer.Invalidate()
+            My.Forms.Main.PanelLevelView.Invalidate()
+            My.Forms.Main.PanelTiles.Invalidate()
+            If HasDetachedTileset Then DetachTileset.PanelTiles.Invalidate()
+        End If
+        If SelTiles Then UpdateSelTiles()
+    End Sub
+
+    ''' <summary>
+    ''' Draws a level's planes at PPT pixels per tile: the picture planes scaled, the ephemeral ones drawn directly;
+    ''' Include picks the planes (all when Nothing)
+    ''' </summary>
+    Public Shared Sub RenderLevelInViewer(ByVal Sender As Object, ByVal G As Graphics, ByVal View As LevelViewSettings, ByVal PPT As Integer, ByVal UseOffset As Boolean, ByVal FillBackground As Boolean, Optional ByVal Include As Func(Of ILevelRenderPlane, Boolean) = Nothing)
+        Dim OffsetX As Integer = If(UseOffset, View.OffsetX, 0), OffsetY As Integer = If(UseOffset, View.OffsetY, 0)
+        If FillBackground Then G.Clear(Color.FromArgb(GeneralConfig.Colors.Background))
+        G.InterpolationMode = Drawing2D.InterpolationMode.NearestNeighbor
+        G.PixelOffsetMode = Drawing2D.PixelOffsetMode.Half
+        For Each Plane In View.Planes
+            If Include IsNot Nothing AndAlso Not Include(Plane) Then Continue For
+            If Not Plane.RenderNow Then Continue For
+            If Plane.IsEphemeral Then
+                Plane.RenderEphemeral(G, PPT, If(Plane.ConsiderOffset, OffsetX, 0), If(Plane.ConsiderOffset, OffsetY, 0))
+            Else
+                If Plane.NeedsUpdate Then Plane.Render()
+                Dim Image As Bitmap = Plane.Image
+                If Image IsNot Nothing Then G.DrawImage(Image, If(Plane.ConsiderOffset, OffsetX, 0) * PPT, If(Plane.ConsiderOffset, OffsetY, 0) * PPT, Image.Width * PPT \ 16, Image.Height * PPT \ 16)
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Paints a viewer: the palette when it shows one, else the current level, then the grid
+    ''' </summary>
+    Public Shared Sub RenderViewer(ByVal Sender As Object, ByVal E As PaintEventArgs, ByVal Palette As Integer, ByVal ShowPalette As Boolean)
+        Dim G As Graphics = E.Graphics
+        G.Clear(Color.FromArgb(GeneralConfig.Colors.Background))
+        If AbiatharFile Is Nothing Then Return
+        Dim PPT As Integer = PixelsPerTile
+        If ShowPalette Then
+            PPT = TlsPixelsPerTile
+            Dim ID As Tileset = If(Palette = 1 And CombineInfoplane, Tileset.ForegroundInfo, CType(Palette, Tileset))
+            If Not TileViewStates.ContainsKey(ID) Then InitializeTileDrawingSurfaces(ID)
+            Dim View As TilesetViewSettings = TileViewStates(ID)
+            G.InterpolationMode = Drawing2D.InterpolationMode.NearestNeighbor
+            G.PixelOffsetMode = Drawing2D.PixelOffsetMode.Half
+            For Each Plane In View.Planes
+                If Not Plane.RenderNow Then Continue For
+                If Plane.IsEphemeral Then
+                    Plane.RenderEphemeral(G, PPT, 0, View.OffsetY)
+                Else
+                    If Plane.NeedsUpdate Then Plane.Render()
+                    If Plane.Image IsNot Nothing Then G.DrawImage(Plane.Image, 0, View.OffsetY * PPT, Plane.Image.Width * PPT \ 16, Plane.Image.Height * PPT \ 16)
+                End If
+            Next
+        ElseIf CurLevel IsNot Nothing Then
+            RenderLevelInViewer(Sender, G, LevelViewStates(CurLevelID), PPT, True, False)
+        End If
+        If ShowGrid Then
+            Using GridPen As New Pen(Color.FromArgb(GeneralConfig.Colors.Grid))
+                For X = 0 To CInt(G.VisibleClipBounds.Right) Step PPT
+                    G.DrawLine(GridPen, X, 0, X, G.VisibleClipBounds.Bottom)
+                Next
+                For Y = 0 To CInt(G.VisibleClipBounds.Bottom) Step PPT
+                    G.DrawLine(GridPen, 0, Y, G.VisibleClipBounds.Right, Y)
+                Next
+            End Using
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Sends the last mouse position to the tools again
+    ''' </summary>
+    Public Shared Sub FireMouseover()
+        Dim Viewer As BufferedPanel = My.Forms.Main.StdViewer
+        Dim At As Point = Viewer.PointToClient(Control.MousePosition)
+        Viewer.FireMouseover(New MouseEventArgs(Control.MouseButtons, 0, At.X, At.Y, 0))
+    End Sub
+
+    ''' <summary>
+    ''' Shows a plane's palette in the viewer (or the detached palette window)
+    ''' </summary>
+    Public Sub ShowTile(ByVal Plane As Short)
+        ShowTileset = Plane
+        If Not HasDetachedTileset Then ShowingTileset = True
+        If TileViewStates IsNot Nothing AndAlso Not TileViewStates.ContainsKey(CurrentPalette) Then InitializeTileDrawingSurfaces(CurrentPalette)
+        If CurTileTool IsNot Nothing Then CurTileTool.SwitchSet(WireupStateWrapper.CurTileset, WireupStateWrapper)
+        UpdateToolInfo()
+        Repaint(True, False, False)
+    End Sub
+
+    ''' <summary>
+    ''' Sets a plane's state, shows it in its label and the Plane menu, and tells the extensions
+    ''' </summary>
+    Public Sub SetPlaneState(ByVal Plane As Byte, ByVal State As PlaneState)
+        PlaneStates(Plane) = State
+        Dim StatusLabels As Label() = {LabelBackgroundStatus, LabelForegroundStatus, LabelInfoplaneStatus}
+        Dim Active As Integer() = {GeneralConfig.Colors.ActiveBackground, GeneralConfig.Colors.ActiveForeground, GeneralConfig.Colors.ActiveInfoplane}
+        StatusLabels(Plane).Text = State.ToString()
+        StatusLabels(Plane).ForeColor = If(State = PlaneState.Active, Color.FromArgb(GeneralConfig.Colors.ActiveStatus), SystemColors.GrayText)
+        StatusLabels(Plane).BackColor = If(State = PlaneState.Active, Color.FromArgb(Active(Plane)), SystemColors.Control)
+        Dim Items As ToolStripMenuItem(,) = {{EditingToolStripMenuItem, VisibleToolStripMenuItem, HiddenToolStripMenuItem},
+            {EditingToolStripMenuItem1, VisibleToolStripMenuItem1, HiddenToolStripMenuItem1}, {EditingToolStripMenuItem2, VisibleToolStripMenuItem2, HiddenToolStripMenuItem2}}
+        For i = 0 To 2
+            Items(Plane, i).Checked = i = State
+        Next
+        DoEventBus(New AbiatharPlaneStateChangeEvent(WireupStateWrapper))
+        Repaint(True, False, False)
+    End Sub
+
+    ''' <summary>
+    ''' Shows the palettes in a window of their own beside the level, or back in the viewer
+    ''' </summary>
+    Public Shared Sub SetDetachedTileset(ByVal Detached As Boolean)
+        If Detached = HasDetachedTileset Then Return
+        HasDetachedTileset = Detached
+        My.Forms.Main.DetachToolStripMenuItem.Checked = Detached
+        If Detached Then
+            ShowingTileset = False
+            DetachTileset.Show(My.Forms.Main)
+        Else
+            DetachTileset.ClosingKN = True
+            DetachTileset.Close()
+        End If
+        Repaint(True, False, False)
+    End Sub
+
+    ''' <summary>
+    ''' A click on a palette goes to the tileset tool, at the palette position under the mouse
+    ''' </summary>
+    Public Shared Sub TilePaletteClick(ByVal Sender As Object, ByVal E As MouseEventArgs, ByVal Pane As Integer)
+        If AbiatharFile Is Nothing OrElse CurTileTool Is Nothing OrElse Not CurTileTool.HandlesTileClick Then Return
+        Dim X As Integer = E.X \ TlsPixelsPerTile, Y As Integer = E.Y \ TlsPixelsPerTile - TilesetOffsetY
+        If X < 0 Or Y < 0 Then Return
+        CurTileTool.TileClick(X, Y, E.Button = MouseButtons.Right, WireupStateWrapper)
+        Repaint(True, False, False)
+    End Sub
+
+    Public Shared Sub TilePaletteMouseOver(ByVal Sender As Object, ByVal E As MouseEventArgs, ByVal Pane As Integer)
+        If AbiatharFile Is Nothing OrElse CurTileTool Is Nothing OrElse Not CurTileTool.HandlesTileMouseMove Then Return
+        Dim X As Integer = E.X \ TlsPixelsPerTile, Y As Integer = E.Y \ TlsPixelsPerTile - TilesetOffsetY
+        If X < 0 Or Y < 0 Then Return
+        CurTileTool.TileMouseMove(X, Y, E.Button = MouseButtons.Left, E.Button = MouseButtons.Right, WireupStateWrapper)
+    End Sub
+
+    ''' <summary>
+    ''' Finds again, across the current level, the tiles the find highlight marks
+    ''' </summary>
+    Public Shared Sub RefreshFindPlane()
+        If CurLevel Is Nothing OrElse Not LevelViewStates.ContainsKey(CurLevelID) Then Return
+        LevelViewStates(CurLevelID).GetPlaneByName(Of FindRenderPlane)("Abiathar:Find").FullUpdate()
+    End Sub
+#End Region
+
+#Region "Project"
+    ''' <summary>
+    ''' Writes the levels (GAMEMAPS, MAPHEAD, and MAPDICT for Huffman maps), the tile info where the project keeps it
+    ''' editable, and the project file
+    ''' </summary>
+    Public Sub SaveWorkingSet()
+        Dim Config As AbiatharFileConfig = FileConfig
+        Dim Maps As New GalaxyLevelSet
+        For Each Entry In Levels.Levels
+            Maps.Levels.Add(Entry.Key, Entry.Value)
+        Next
+        Dim InProject = Function(File As String) IO.Path.Combine(OpenedLocation, File)
+        Maps.ToFiles(InProject(Config.MapFiles.GameMaps), InProject(Config.MapFiles.MapHead), Config.MapType, If(Config.MapFiles.MapDict Is Nothing, Nothing, InProject(Config.MapFiles.MapDict)))
+        If Config.TileInfoLoader.UseTileinfo And Not Config.TileInfoLoader.InMemory And TileInfo IsNot Nothing Then
+            If Config.TileInfoLoader.InMaphead Then
+                Using Head As New IO.FileStream(InProject(Config.MapFiles.MapHead), IO.FileMode.Append)
+                    Dim Info As Byte() = TileInfo.ToBytes()
+                    Head.Write(Info, 0, Info.Length)
+                End Using
+            Else
+                IO.File.WriteAllBytes(InProject(Config.MapFiles.TileInfo), TileInfo.ToBytes())
+            End If
+        End If
+        Dim Project As New XElement("AbiatharProject")
+        For Each Section In AbiatharFile.Config
+            Project.Add(Section.Value.ToXml(Section.Key))
+        Next
+        Project.Save(AbiatharPath)
+        ChangesMade = False
+    End Sub
+
+    ''' <summary>
+    ''' Closes the project, offering to save unsaved changes first; False when the user keeps it open
+    ''' </summary>
+    Public Function CloseWorkingSet(ByVal Exiting As Boolean) As Boolean
+        If AbiatharFile Is Nothing Then Return True
+        If ChangesMade Then
+            Select Case MsgBox("Save changes to the project?", MsgBoxStyle.YesNoCancel Or MsgBoxStyle.Question)
+                Case MsgBoxResult.Yes : SaveWorkingSet()
+                Case MsgBoxResult.Cancel : Return False
+            End Select
+        End If
+        SetCurTool(Nothing, False)
+        SetCurTileTool(Nothing, False)
+        If Exiting Then Return True
+        For Each View In LevelViewStates.Values
+            View.Destroy()
+        Next
+        LevelViewStates.Clear()
+        TileViewStates.Clear()
+        TileCache = Nothing
+        Levels = Nothing
+        CurLevel = Nothing
+        CurLevelID = -1
+        AbiatharFile = Nothing
+        TileInfo = Nothing
+        If Graphics IsNot Nothing Then Graphics.Dispose()
+        Graphics = Nothing
+        ShowingTileset = False
+        UndoStack.Clear()
+        RedoStack.Clear()
+        ChangesMade = False
+        UpdateLevelsList()
+        UpdateLevelLabel()
+        Text = "Abiathar"
+        Repaint(True, False, False)
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Makes sure the project names its sound files, asking for them when it does not; False when the user gives up
+    ''' </summary>
+    Public Function SetupAudio() As Boolean
+        If AbiatharFile Is Nothing Then Return False
+        Dim Files As AbiatharFileConfig.AudioFilesConfig = FileConfig.AudioFiles
+        If Files.Audio <> "" And Files.AudioHed <> "" And Files.AudioDct <> "" Then Return True
+        Dim Ask = Function(Title As String) As String
+                      Using Dialog = CreateFileDialog(False)
+                          Dialog.Title = Title
+                          Dialog.InitialDirectory = OpenedLocation
+                          Dialog.Filter = "All files|*.*"
+                          Return If(Dialog.ShowDialog(Me) = DialogResult.OK, Dialog.FileName, "")
+                      End Using
+                  End Function
+        Dim Audio As String = Ask("Choose the AUDIO file"), AudioHed As String = "", AudioDct As String = ""
+        If Audio <> "" Then AudioHed = Ask("Choose the AUDIOHED file")
+        If AudioHed <> "" Then AudioDct = Ask("Choose the AUDIODCT file")
+        If AudioDct = "" Then Return False
+        Files.Audio = Audio
+        Files.AudioHed = AudioHed
+        Files.AudioDct = AudioDct
+        ChangesMade = True
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' The patch lines the project's files need, in CKPatch form: the header, the level files, the graphics, the tile
+    ''' info, the sound files, the song of each level, and the footer
+    ''' </summary>
+    Public Shared Function AutoGenPatches() As String
+        Dim Config As AbiatharFileConfig = FileConfig
+        Dim Patch As AbiatharFileConfig.PatchConfig = Config.PatchGenerator
+        Dim Lines As New List(Of String)
+        Dim Add = Sub(Command As String, File As String)
+                      If Command <> "" And File <> "" Then Lines.Add(Command.TrimEnd() & " " & File)
+                  End Sub
+        Lines.Add("%ext " & Patch.CKPatchExtension)
+        Add(Patch.MapHeadCommand, Config.MapFiles.MapHead)
+        If Config.MapType = "Huffman" Then Add(Patch.MapDictCommand, Config.MapFiles.MapDict)
+        If Config.GraphicsFiles IsNot Nothing AndAlso Not Config.GraphicsFiles.UseBitmap Then
+            Add("%egahead", Config.GraphicsFiles.EgaHead)
+            Add(Patch.EgaDictOverrideCommand, Config.GraphicsFiles.EgaDict)
+        End If
+        If Config.TileInfoLoader.UseTileinfo And Not Config.TileInfoLoader.InMemory And Not Config.TileInfoLoader.InMaphead Then Add(Patch.TileInfoCommand, Config.MapFiles.TileInfo)
+        If Config.AudioFiles IsNot Nothing Then
+            Add(Patch.AudioHedCommand, Config.AudioFiles.AudioHed)
+            Add(Patch.AudioDctCommand, Config.AudioFiles.AudioDct)
+            Dim Songs As List(Of Integer) = Config.AudioFiles.LevelChunkMappings
+            If Songs IsNot Nothing AndAlso Songs.Count > 0 AndAlso Patch.MusicMappingCommand <> "" Then
+                Lines.Add(Patch.MusicMappingCommand & " " & String.Join(" ", Songs.Select(Function(c) "$" & Hex(Math.Max(0, c - Config.AudioSettings.ImfStart)).PadLeft(4, "0"c) & "W")))
+            End If
+        End If
+        Lines.Add("%end")
+        Return String.Join(vbCrLf, Lines)
+    End Function
+#End Region
+
+    Partial Public Class StateManager
+        Partial Public Class ViewStateGenerator
+            ''' <summary>
+            ''' Coordinates and tile numbers are shown in hexadecimal as UseHexadecimalDisplay says
+            ''' </summary>
+            Public Function GetNumberDisplay(Value As Integer, Digits As Integer, Type As AbiatharNumberType) As String Implements IViewState.GetNumberDisplay
+                With Main.GeneralConfig.UseHexadecimalDisplay
+                    Return HexNum(Value, Digits, If(Type = AbiatharNumberType.Coordinate, .MouseOverCoordinate, .MouseOverTile))
+                End With
+            End Function
+        End Class
+    End Class
+End Class
