@@ -15,19 +15,19 @@ Public Class DependencyGatherer
         Public NeedsFile As Boolean
         Public LoadTileinfo As Boolean
         Public FromMemory As Boolean
-        Public InMaphead As Boolean
+        Public Editable As Boolean
         Public Name As String
         Public ShortName As Char
         ''' <summary>
-        ''' Arguments are not in field order: l sets LoadTileinfo, h InMaphead, Nf NeedsFile, m
-        ''' FromMemory and en WithMaphead. The table below passes them by position.
+        ''' Arguments are not in field order: l sets LoadTileinfo, h WithMaphead, Nf Editable, m
+        ''' FromMemory and en NeedsFile. The table below passes them by position.
         ''' </summary>
         Public Sub New(ByVal l As Boolean, ByVal h As Boolean, ByVal Nf As Boolean, ByVal m As Boolean, ByVal en As Boolean, ByVal n As String, ByVal sn As Char)
             LoadTileinfo = l
-            InMaphead = h
-            NeedsFile = Nf
+            WithMaphead = h
+            Editable = Nf
             FromMemory = m
-            WithMaphead = en
+            NeedsFile = en
             Name = n
             ShortName = sn
         End Sub
@@ -311,12 +311,12 @@ Public Class DependencyGatherer
                 DepsFile.TileInfoLoader.InMaphead = True
             End If
             ' Only "Read-only from memory" reads tileinfo in memory with no file.
-            If MMOp.FromMemory And Not MMOp.NeedsFile Then
+            If MMOp.FromMemory And Not MMOp.Editable Then
                 DepsFile.TileInfoLoader.InMemory = True
             End If
             ' The two "Dump and save" options dump tileinfo for creation; every other loading
             ' option reads it from files.
-            If MMOp.FromMemory And MMOp.NeedsFile Then
+            If MMOp.FromMemory And MMOp.Editable Then
                 DepsFile.CreationInfo.TileinfoSource = AbiatharFileConfig.ResxSource.Dump
             Else
                 DepsFile.CreationInfo.TileinfoSource = AbiatharFileConfig.ResxSource.Files

@@ -44,6 +44,124 @@ Partial Public Class Main
         Next
     End Sub
 
+#Region "Start"
+    ''' <summary>
+    ''' Sets up the shared state, loads editor.aconf, loads the extensions and registers their tools, and applies the
+    ''' default view
+    ''' </summary>
+    Private Sub Main_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+        StartPath = IO.Directory.GetCurrentDirectory()
+        IsPEOS = Splash.IsPEOS
+        LevelViewStates = New Dictionary(Of Byte, LevelViewSettings)
+        TileViewStates = New Dictionary(Of Tileset, TilesetViewSettings)
+        UndoStack = New Stack(Of Tuple(Of DateTime, IUndoableAction))
+        RedoStack = New Stack(Of Tuple(Of DateTime, IUndoableAction))
+        PlaneStates = {PlaneState.Active, PlaneState.Active, PlaneState.Active}
+        CurLevelID = -1
+        ReDim CopiedBlocks(8)
+        ReDim CopiedBlockViewStates(8)
+        WireupStateWrapper = New StateManager
+        GeneralConfig = New AbiatharCoreConfig
+        If IO.File.Exists("editor.aconf") Then
+            GeneralConfig.Load("editor.aconf")
+            GeneralConfig.AdaptVersion()
+        End If
+
+        LoadedExtensions = New List(Of IAbiatharExtension)
+        EventBusStops = New List(Of Tuple(Of Reflection.MethodInfo, Type, Object))
+        CoreExtension = New StandardTools
+        TourExtension = New Tour
+        For Each Extension As IAbiatharExtension In {CoreExtension, TourExtension}
+            LoadedExtensions.Add(Extension)
+            CacheEventBusStops(Extension)
+        Next
+        Dim LevelTools As New AbiatharRegisterToolsEvent(Of IAbiatharLevelTool)(WireupStateWrapper)
+        DoEventBus(LevelTools)
+        LoadedTools = LevelTools.Tools
+        Dim TileTools As New AbiatharRegisterToolsEvent(Of IAbiatharTilesetTool)(WireupStateWrapper)
+        DoEventBus(TileTools)
+        LoadedTileTools = TileTools.Tools
+        For Each Tool In LoadedTools
+            Dim Chosen As IAbiatharLevelTool = Tool
+            For Each ToolsMenu In {ToolsToolStripMenuItem, ToolsCombinedToolStripMenuItem}
+                ToolsMenu.DropDownItems.Add(New ToolStripMenuItem(Tool.Name, Tool.Icon, Sub() SetCurTool(Chosen, True)) With {.Tag = Tool, .ShortcutKeyDisplayString = Tool.ShortcutText})
+            Next
+        Next
+        ToolsCombinedToolStripMenuItem.DropDownItems.Add(New ToolStripSeparator)
+        For Each Tool In LoadedTileTools
+            Dim Chosen As IAbiatharTilesetTool = Tool
+            For Each ToolsMenu In {ToolsTilesetToolStripMenuItem, ToolsCombinedToolStripMenuItem}
+                ToolsMenu.DropDownItems.Add(New ToolStripMenuItem(Tool.Name, Tool.Icon, Sub() SetCurTileTool(Chosen, True)) With {.Tag = Tool, .ShortcutKeyDisplayString = Tool.ShortcutText})
+            Next
+        Next
+        SetCurTool(LoadedTools(Math.Min(GeneralConfig.DefaultLevelToolID, LoadedTools.Count - 1)), False)
+        SetCurTileTool(LoadedTileTools(Math.Min(GeneralConfig.DefaultTilesetToolID, LoadedTileTools.Count - 1)), False)
+
+        With GeneralConfig.DefaultView
+            ToolsNoPersist = .AutoToolCancel
+            DisableUndo = .HighSpeedMode
+            PixelsPerTile = .Zoom
+            ShowGrid = .ShowGrid
+            RenderLinks = .ShowLinks
+            ShowTileinfo = .ShowTileProps
+            SinglePlane = .LoneEditing
+            CombineInfoplane = .AssimilateInfoplane
+            AutoToolCancelToolStripMenuItem.Checked = .AutoToolCancel
+            HighSpeedModeToolStripMenuItem.Checked = .HighSpeedMode
+            GridToolStripMenuItem.Checked = .ShowGrid
+            LinksToolStripMenuItem.Checked = .ShowLinks
+            TilePropertiesToolStripMenuItem.Checked = .ShowTileProps
+            LoneEditingToolStripMenuItem.Checked = .LoneEditing
+            AssimilateInfoplaneToolStripMenuItem.Checked = .AssimilateInfoplane
+            ContextualToolStripMenuItem.Checked = .ContextualHelp
+            PanelContextHelp.Visible = .ContextualHelp
+        End With
+        HighlightCurTile = GeneralConfig.ShowAdvancedMenuOptions.HighlightCurrentTile
+        CurrentTileToolStripMenuItem.Checked = HighlightCurTile
+        With GeneralConfig.ShowAdvancedMenuOptions
+            CrashNowToolStripMenuItem.Visible = .DebugCrash
+            CacheAllToolStripMenuItem.Visible = .CacheAll
+            HaveBetaKeyToolStripMenuItem.Visible = .BetaTester
+        End With
+        LabelVersion.Text = Versioning.CurrentVersionName
+        OSToolStripMenuItem.Visible = IsPEOS
+
+        ' The find highlight's controls in the status strip, shown with the highlight
+        FindToolSeparators = {New ToolStripSeparator With {.Visible = False}, New ToolStripSeparator With {.Visible = False}}
+        FindToolCheckBox = New CheckBox With {.Text = "Pulse", .BackColor = Color.Transparent}
+        AddHandler FindToolCheckBox.CheckedChanged, Sub() EnableFindPulse()
+        FindToolStatusItem = New ToolStripControlHost(FindToolCheckBox) With {.Visible = False}
+        StatusStrip.Items.AddRange({FindToolSeparators(0), FindToolStatusItem, FindToolSeparators(1)})
+
+        For Plane As Byte = 0 To 2
+            SetPlaneState(Plane, PlaneState.Active)
+        Next
+        UpdateLevelsList()
+        UpdateLevelLabel()
+        UpdateSelTiles()
+        UpdateToolInfo()
+    End Sub
+
+    ''' <summary>
+    ''' On the first run (no editor.aconf yet): the setup, then the welcome, whose OK starts the tour
+    ''' </summary>
+    Private Sub Main_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
+        If IsPEOS Then PeosDrive.Show(Me)
+        If Not IO.File.Exists("editor.aconf") Then
+            Oobe.GeneralConfig = GeneralConfig
+            Oobe.ShowDialog(Me)
+            GeneralConfig = Oobe.GeneralConfig
+            GeneralConfig.Save("editor.aconf")
+            If Welcome.ShowDialog(Me) = DialogResult.OK Then StartTour()
+        End If
+        If GeneralConfig.ShowDidYouKnow Then TimerTip.Start()
+    End Sub
+
+    Private Sub StdViewer_Paint(sender As Object, e As PaintEventArgs) Handles StdViewer.Paint
+        RenderViewer(sender, e, ShowTileset, ShowingTileset)
+    End Sub
+#End Region
+
 #Region "Tiles"
     ''' <summary>
     ''' A tile's picture, from the project's graphics, kept in TileCache; a blank tile without graphics
@@ -122,11 +240,14 @@ Partial Public Class Main
             .LabelToolData.Text = If(OnPalette, TileToolData, LevelToolData)
             .LabelContextTool.Text = If(OnPalette, If(CurTileTool Is Nothing, "", CurTileTool.Name), If(CurTool Is Nothing, "", CurTool.Name))
             .LabelContextHelp.Text = If(OnPalette, TileContextHelp, LevelContextHelp)
-            For Each Item As ToolStripMenuItem In .ToolsToolStripMenuItem.DropDownItems.OfType(Of ToolStripMenuItem)()
-                Item.Checked = Item.Tag Is CurTool
-            Next
-            For Each Item As ToolStripMenuItem In .ToolsTilesetToolStripMenuItem.DropDownItems.OfType(Of ToolStripMenuItem)()
-                Item.Checked = Item.Tag Is CurTileTool
+            ' The level's tools, the palette's, or both beside a detached palette
+            .ToolsToolStripMenuItem.Visible = Not ShowingTileset And Not HasDetachedTileset
+            .ToolsTilesetToolStripMenuItem.Visible = ShowingTileset And Not HasDetachedTileset
+            .ToolsCombinedToolStripMenuItem.Visible = HasDetachedTileset
+            For Each ToolsMenu In {.ToolsToolStripMenuItem, .ToolsTilesetToolStripMenuItem, .ToolsCombinedToolStripMenuItem}
+                For Each Item As ToolStripMenuItem In ToolsMenu.DropDownItems.OfType(Of ToolStripMenuItem)()
+                    Item.Checked = Item.Tag Is CurTool Or Item.Tag Is CurTileTool
+                Next
             Next
         End With
     End Sub
