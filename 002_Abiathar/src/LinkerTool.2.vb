@@ -33,6 +33,7 @@ Public Class LinkerTool
                     ' Link values pack a spot as X*256+Y, so (3, 5) becomes 773. Both coordinates
                     ' must stay below 256 to fit in a UShort.
                     Response.SelTiles(2) = CUShort(X * 256 + Y)
+                    Response.NotifySelTileChange(2)
                     Response.ViewState.RerenderSelTiles()
                     Response.CancelTool(False, False)
                 End If

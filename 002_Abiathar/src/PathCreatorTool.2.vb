@@ -83,6 +83,7 @@ Public Class PathCreatorTool
         Points = New List(Of UInt16)
         ' Without path tiles in the config, DisallowPath makes clicks and previews do nothing for
         ' this use.
+        DisallowPath = False
         If Help.Config(Response).Paths Is Nothing Then
             DisallowPath = True
             Response.ViewState.SetInfoText("Pathing is disabled", False)

@@ -142,7 +142,7 @@ Public Class TileRectUndo
 
     ReadOnly Property Description As String Implements IUndoableAction.Description
         Get
-            Return "Fill " & Rect.Width & " by " & Rect.Height & " rectangle in level " & LevelID
+            Return "Fill " & (Rect.Width + 1) & " by " & (Rect.Height + 1) & " rectangle in level " & LevelID
         End Get
     End Property
 

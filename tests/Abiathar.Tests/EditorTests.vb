@@ -85,3 +85,45 @@ Public Class EditorTests
         Assert.ThrowsAny(Of Exception)(Sub() Config.Load(Path.Combine(Folder, "broken.aconf")))
     End Sub
 End Class
+
+''' <summary>
+''' Tile properties packed into one number, shown in the Tile Property Modifier's window and packed again
+''' </summary>
+<Collection("Editor")>
+Public Class TilePropertyTests
+    Private Shared Function RoundTrip(Raw As ULong, Foreground As Boolean) As ULong
+        Main.GeneralConfig = New AbiatharCoreConfig
+        Using Window As New TileProperty
+            Window.Show()
+            Window.LoadPropertyLists(New AbiatharFileConfig)
+            Window.Setup(Raw, Foreground)
+            Return Window.Final()
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub ForegroundPropertiesSurviveTheWindow()
+        Dim Raw As ULong = PropertyAssemblyHelper.AssembleForegroundProperty(3, 1, 17, 9, 15, True, -3, 12)
+        Assert.Equal(Raw, RoundTrip(Raw, True))
+        Assert.Equal(3, TileinfoHelper.RightProperty(Raw))
+        Assert.Equal(1, TileinfoHelper.LeftProperty(Raw))
+        Assert.Equal(17, TileinfoHelper.TopProperty(Raw))
+        Assert.Equal(9, TileinfoHelper.BottomProperty(Raw))
+        Assert.Equal(15, TileinfoHelper.SpecialEffect(Raw))
+        Assert.True(TileinfoHelper.IsForeground(Raw))
+        Assert.Equal(-3, TileinfoHelper.AnimOffset(Raw))
+        Assert.Equal(12, TileinfoHelper.AnimTime(Raw))
+        Dim Plain As ULong = PropertyAssemblyHelper.AssembleForegroundProperty(1, 0, 1, 0, 127, False, 127, 255)
+        Assert.Equal(Plain, RoundTrip(Plain, True))
+        Assert.False(TileinfoHelper.IsForeground(Plain))
+        Assert.Equal(127, TileinfoHelper.SpecialEffect(Plain))
+    End Sub
+
+    <Fact>
+    Public Sub BackgroundPropertiesSurviveTheWindow()
+        Dim Raw As UShort = PropertyAssemblyHelper.AssembleBackgroundProperty(-127, 200)
+        Assert.Equal(CULng(Raw), RoundTrip(Raw, False))
+        Assert.Equal(-127, BackgroundAnimHelper.AnimOffset(Raw))
+        Assert.Equal(200, BackgroundAnimHelper.AnimTime(Raw))
+    End Sub
+End Class
