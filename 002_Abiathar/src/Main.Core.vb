@@ -7,7 +7,13 @@ Partial Public Class Main
     Public Shared SelTile(2) As UShort, LastSelTiles(2) As UShort
     ''' <summary>Ten favourite tiles per plane; slot 0 holds the previous selection</summary>
     Public Shared MiniPalettes(2, 9) As UShort
-    Public Shared CurLevel As GalaxyLevel
+    ''' <summary>The current level (CurLevelID), Nothing for none</summary>
+    Public Shared ReadOnly Property CurLevel As GalaxyLevel
+        Get
+            If Levels Is Nothing OrElse CurLevelID < 0 OrElse Not Levels.Levels.ContainsKey(CurLevelID) Then Return Nothing
+            Return Levels.Levels(CurLevelID)
+        End Get
+    End Property
     ''' <summary>The palette shown (a Tileset value, 0 to 2)</summary>
     Public Shared ShowTileset As Byte
     Public Shared ShowGrid, RenderLinks, ShowTileinfo, HighlightCurTile As Boolean
@@ -220,14 +226,31 @@ Partial Public Class Main
         UpdateToolInfo()
     End Sub
 
+    ''' <summary>Whether the tileset tool has been started on a palette (which needs a project)</summary>
+    Private Shared TileToolStarted As Boolean
+
     Public Shared Sub SetCurTileTool(ByVal Tool As IAbiatharTilesetTool, ByVal Voluntary As Boolean)
-        If CurTileTool IsNot Nothing Then CurTileTool.Canceled(Voluntary, WireupStateWrapper)
+        If CurTileTool IsNot Nothing And TileToolStarted Then CurTileTool.Canceled(Voluntary, WireupStateWrapper)
+        TileToolStarted = False
         CurTileTool = Tool
         TileToolData = ""
         TileContextHelp = ""
         DragClickTileMode = ClickDragTranslationMode.Deactivated
-        If Tool IsNot Nothing AndAlso AbiatharFile IsNot Nothing Then Tool.StartUse(WireupStateWrapper.CurTileset, WireupStateWrapper)
+        StartTileTool()
         UpdateToolInfo()
+    End Sub
+
+    ''' <summary>
+    ''' Starts the tileset tool on the shown palette, or moves it there when it has started already
+    ''' </summary>
+    Private Shared Sub StartTileTool()
+        If CurTileTool Is Nothing Or AbiatharFile Is Nothing Then Return
+        If TileToolStarted Then
+            CurTileTool.SwitchSet(WireupStateWrapper.CurTileset, WireupStateWrapper)
+        Else
+            CurTileTool.StartUse(WireupStateWrapper.CurTileset, WireupStateWrapper)
+            TileToolStarted = True
+        End If
     End Sub
 
     ''' <summary>
@@ -259,11 +282,11 @@ Partial Public Class Main
     ''' </summary>
     Public Shared Sub SetCurLevel(ByVal ID As Short)
         CurLevelID = ID
-        CurLevel = If(ID < 0 OrElse Levels Is Nothing OrElse Not Levels.Levels.ContainsKey(ID), Nothing, Levels.Levels(ID))
         If CurLevel IsNot Nothing Then
             If Not LevelViewStates.ContainsKey(ID) Then InitializeLevelDrawingSurfaces(CurLevel, ID)
             If CurTool IsNot Nothing Then CurTool.SwitchLevel(New LevelWrapper(CurLevel), WireupStateWrapper)
         End If
+        UpdateLevelsList()
         UpdateLevelLabel()
         Repaint(True, False, False)
     End Sub
@@ -491,7 +514,7 @@ Partial Public Class Main
         ShowTileset = Plane
         If Not HasDetachedTileset Then ShowingTileset = True
         If TileViewStates IsNot Nothing AndAlso Not TileViewStates.ContainsKey(CurrentPalette) Then InitializeTileDrawingSurfaces(CurrentPalette)
-        If CurTileTool IsNot Nothing Then CurTileTool.SwitchSet(WireupStateWrapper.CurTileset, WireupStateWrapper)
+        StartTileTool()
         UpdateToolInfo()
         Repaint(True, False, False)
     End Sub
@@ -611,7 +634,6 @@ Partial Public Class Main
         TileViewStates.Clear()
         TileCache = Nothing
         Levels = Nothing
-        CurLevel = Nothing
         CurLevelID = -1
         AbiatharFile = Nothing
         TileInfo = Nothing
