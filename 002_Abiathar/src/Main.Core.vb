@@ -100,8 +100,8 @@ Partial Public Class Main
                 ToolsMenu.DropDownItems.Add(New ToolStripMenuItem(Tool.Name, Tool.Icon, Sub() SetCurTileTool(Chosen, True)) With {.Tag = Tool, .ShortcutKeyDisplayString = Tool.ShortcutText})
             Next
         Next
-        SetCurTool(LoadedTools(Math.Min(GeneralConfig.DefaultLevelToolID, LoadedTools.Count - 1)), False)
-        SetCurTileTool(LoadedTileTools(Math.Min(GeneralConfig.DefaultTilesetToolID, LoadedTileTools.Count - 1)), False)
+        SetCurTool(Nothing, False)
+        SetCurTileTool(Nothing, False)
 
         With GeneralConfig.DefaultView
             ToolsNoPersist = .AutoToolCancel
@@ -166,6 +166,14 @@ Partial Public Class Main
     Private Sub StdViewer_Paint(sender As Object, e As PaintEventArgs) Handles StdViewer.Paint
         RenderViewer(sender, e, ShowTileset, ShowingTileset)
     End Sub
+
+    Private Sub PanelLevelView_Paint(sender As Object, e As PaintEventArgs) Handles PanelLevelView.Paint
+        RenderViewer(sender, e, ShowTileset, False)
+    End Sub
+
+    Private Sub PanelTiles_Paint(sender As Object, e As PaintEventArgs) Handles PanelTiles.Paint
+        RenderViewer(sender, e, ShowTileset, True)
+    End Sub
 #End Region
 
 #Region "Tiles"
@@ -216,23 +224,38 @@ Partial Public Class Main
 #End Region
 
 #Region "Tools"
+    ''' <summary>
+    ''' The configured default tool (DefaultLevelToolID or DefaultTilesetToolID), or the first that can be one
+    ''' </summary>
+    Private Shared Function DefaultTool(Of T As IAbiatharTool)(Tools As List(Of T), ID As Integer, CanBeDefault As Func(Of T, Boolean)) As T
+        Dim Choice As T = Tools.ElementAtOrDefault(ID)
+        If Choice Is Nothing OrElse Not CanBeDefault(Choice) Then Choice = Tools.FirstOrDefault(CanBeDefault)
+        Return Choice
+    End Function
+
+    ''' <summary>
+    ''' Cancels the level tool and starts Tool, or the default tool for Nothing
+    ''' </summary>
     Public Shared Sub SetCurTool(ByVal Tool As IAbiatharLevelTool, ByVal Voluntary As Boolean)
         If CurTool IsNot Nothing Then CurTool.Canceled(Voluntary, WireupStateWrapper)
-        CurTool = Tool
+        CurTool = If(Tool, DefaultTool(LoadedTools, GeneralConfig.DefaultLevelToolID, Function(t) t.CanBeDefault))
         LevelToolData = ""
         LevelContextHelp = ""
         DragClickMode = ClickDragTranslationMode.Deactivated
-        If Tool IsNot Nothing AndAlso CurLevel IsNot Nothing Then Tool.StartUse(New LevelWrapper(CurLevel), WireupStateWrapper)
+        If CurTool IsNot Nothing AndAlso CurLevel IsNot Nothing Then CurTool.StartUse(New LevelWrapper(CurLevel), WireupStateWrapper)
         UpdateToolInfo()
     End Sub
 
     ''' <summary>Whether the tileset tool has been started on a palette (which needs a project)</summary>
     Private Shared TileToolStarted As Boolean
 
+    ''' <summary>
+    ''' Cancels the tileset tool and starts Tool, or the default tileset tool for Nothing
+    ''' </summary>
     Public Shared Sub SetCurTileTool(ByVal Tool As IAbiatharTilesetTool, ByVal Voluntary As Boolean)
         If CurTileTool IsNot Nothing And TileToolStarted Then CurTileTool.Canceled(Voluntary, WireupStateWrapper)
         TileToolStarted = False
-        CurTileTool = Tool
+        CurTileTool = If(Tool, DefaultTool(LoadedTileTools, GeneralConfig.DefaultTilesetToolID, Function(t) t.CanBeDefault))
         TileToolData = ""
         TileContextHelp = ""
         DragClickTileMode = ClickDragTranslationMode.Deactivated
