@@ -6,10 +6,10 @@ Public Enum DefaultFile As Byte
     MapHead = 5
     MapDict = 4
     TileInfo = 6
-    CKPatch = 7
+    Patch = 7
     Audio = 8
-    AudioHed = 9
-    AudioDct = 10
-    UnmaskedBmp = 11
-    MaskedBmp = 12
+    Head_Audio = 9
+    Head_AudioDict = 10
+    Head_UBMP = 11
+    Head_MBMP = 12
 End Enum
