@@ -467,19 +467,27 @@ Partial Public Class Main
     Public Shared Sub RenderLevelInViewer(ByVal Sender As Object, ByVal G As Graphics, ByVal View As LevelViewSettings, ByVal PPT As Integer, ByVal UseOffset As Boolean, ByVal FillBackground As Boolean, Optional ByVal Include As Func(Of ILevelRenderPlane, Boolean) = Nothing)
         Dim OffsetX As Integer = If(UseOffset, View.OffsetX, 0), OffsetY As Integer = If(UseOffset, View.OffsetY, 0)
         If FillBackground Then G.Clear(Color.FromArgb(GeneralConfig.Colors.Background))
+        For Each Plane In View.Planes
+            If Include Is Nothing OrElse Include(Plane) Then DrawPlane(G, Plane, PPT, OffsetX, OffsetY)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Draws one plane when it renders now: its picture scaled to PPT pixels per tile, or an ephemeral plane directly,
+    ''' at the offset (in tiles) when the plane considers it
+    ''' </summary>
+    Private Shared Sub DrawPlane(ByVal G As Graphics, ByVal Plane As IRenderPlane, ByVal PPT As Integer, ByVal OffsetX As Integer, ByVal OffsetY As Integer)
+        If Not Plane.RenderNow Then Return
+        If Not Plane.ConsiderOffset Then OffsetX = 0 : OffsetY = 0
         G.InterpolationMode = Drawing2D.InterpolationMode.NearestNeighbor
         G.PixelOffsetMode = Drawing2D.PixelOffsetMode.Half
-        For Each Plane In View.Planes
-            If Include IsNot Nothing AndAlso Not Include(Plane) Then Continue For
-            If Not Plane.RenderNow Then Continue For
-            If Plane.IsEphemeral Then
-                Plane.RenderEphemeral(G, PPT, If(Plane.ConsiderOffset, OffsetX, 0), If(Plane.ConsiderOffset, OffsetY, 0))
-            Else
-                If Plane.NeedsUpdate Then Plane.Render()
-                Dim Image As Bitmap = Plane.Image
-                If Image IsNot Nothing Then G.DrawImage(Image, If(Plane.ConsiderOffset, OffsetX, 0) * PPT, If(Plane.ConsiderOffset, OffsetY, 0) * PPT, Image.Width * PPT \ 16, Image.Height * PPT \ 16)
-            End If
-        Next
+        If Plane.IsEphemeral Then
+            Plane.RenderEphemeral(G, PPT, OffsetX, OffsetY)
+        Else
+            If Plane.NeedsUpdate Then Plane.Render()
+            Dim Image As Bitmap = Plane.Image
+            If Image IsNot Nothing Then G.DrawImage(Image, OffsetX * PPT, OffsetY * PPT, Image.Width * PPT \ 16, Image.Height * PPT \ 16)
+        End If
     End Sub
 
     ''' <summary>
@@ -495,16 +503,8 @@ Partial Public Class Main
             Dim ID As Tileset = If(Palette = 1 And CombineInfoplane, Tileset.ForegroundInfo, CType(Palette, Tileset))
             If Not TileViewStates.ContainsKey(ID) Then InitializeTileDrawingSurfaces(ID)
             Dim View As TilesetViewSettings = TileViewStates(ID)
-            G.InterpolationMode = Drawing2D.InterpolationMode.NearestNeighbor
-            G.PixelOffsetMode = Drawing2D.PixelOffsetMode.Half
             For Each Plane In View.Planes
-                If Not Plane.RenderNow Then Continue For
-                If Plane.IsEphemeral Then
-                    Plane.RenderEphemeral(G, PPT, 0, View.OffsetY)
-                Else
-                    If Plane.NeedsUpdate Then Plane.Render()
-                    If Plane.Image IsNot Nothing Then G.DrawImage(Plane.Image, 0, View.OffsetY * PPT, Plane.Image.Width * PPT \ 16, Plane.Image.Height * PPT \ 16)
-                End If
+                DrawPlane(G, Plane, PPT, 0, View.OffsetY)
             Next
         ElseIf CurLevel IsNot Nothing Then
             RenderLevelInViewer(Sender, G, LevelViewStates(CurLevelID), PPT, True, False)
