@@ -628,12 +628,153 @@ Partial Public Class Main
                 IO.File.WriteAllBytes(InProject(Config.MapFiles.TileInfo), TileInfo.ToBytes())
             End If
         End If
+        WriteProjectFile(AbiatharFile, AbiatharPath)
+        ChangesMade = False
+        UndoStack.Clear()
+        RedoStack.Clear()
+    End Sub
+
+    ''' <summary>
+    ''' Writes the project file (.adeps): an element per configuration section, named as the section
+    ''' </summary>
+    Private Shared Sub WriteProjectFile(ByVal Sections As AbiatharDependencyFile, ByVal FileName As String)
         Dim Project As New XElement("AbiatharProject")
-        For Each Section In AbiatharFile.Config
+        For Each Section In Sections.Config
             Project.Add(Section.Value.ToXml(Section.Key))
         Next
-        Project.Save(AbiatharPath)
-        ChangesMade = False
+        Project.Save(FileName)
+    End Sub
+
+    ''' <summary>
+    ''' Opens a project file: each section goes to the extension that claims its name ("Core" to AbiatharFileConfig),
+    ''' then the levels, tile info and graphics it names are loaded. A project that can't be loaded leaves none open.
+    ''' </summary>
+    Public Function OpenProject(ByVal FileName As String) As Boolean
+        If Not CloseWorkingSet(False) Then Return False
+        Try
+            Dim Project As New AbiatharDependencyFile With {.Config = New Dictionary(Of String, BriberiaConfig)}
+            For Each Section In XDocument.Load(FileName).Root.Elements()
+                Dim Claim As New AbiatharLoadFileConfigEvent(WireupStateWrapper, Section.Name.LocalName)
+                DoEventBus(Claim)
+                If Claim.ConfigTemplate Is Nothing Then Continue For
+                Claim.ConfigTemplate.LoadXml(Section)
+                Project.Config(Claim.Name) = Claim.ConfigTemplate
+            Next
+            If Not Project.Config.ContainsKey("Core") Then Throw New IO.InvalidDataException("The file holds no project settings.")
+            AbiatharFile = Project
+            AbiatharPath = IO.Path.GetFullPath(FileName)
+            LoadWorkingSet()
+            Return True
+        Catch Ex As Exception
+            ChangesMade = False
+            CloseWorkingSet(False)
+            MsgBox("The project could not be opened: " & Ex.Message, MsgBoxStyle.Critical)
+            Return False
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Loads what the open project's settings name from its resource folder: the levels, the tile info (its own file,
+    ''' after MAPHEAD's offsets, or the episode's default in memory) and the graphics (EGAGRAPH, or the episode's default
+    ''' bitmaps), then shows the first level
+    ''' </summary>
+    Private Sub LoadWorkingSet()
+        Dim Config As AbiatharFileConfig = FileConfig
+        OpenedLocation = IO.Path.GetDirectoryName(AbiatharPath)
+        If Config.CreationInfo IsNot Nothing AndAlso Config.CreationInfo.Directory <> "" Then OpenedLocation = IO.Path.Combine(OpenedLocation, Config.CreationInfo.Directory)
+        Dim Names As New List(Of String) From {Config.MapFiles.GameMaps, Config.MapFiles.MapHead, Config.MapFiles.MapDict, Config.MapFiles.TileInfo}
+        If Config.GraphicsFiles IsNot Nothing Then Names.AddRange({Config.GraphicsFiles.EgaGraph, Config.GraphicsFiles.EgaHead, Config.GraphicsFiles.EgaDict})
+        For Each Listed In Names
+            If Not IsRelativeSubPath(Listed) Then Throw New IO.InvalidDataException(Listed & " is not a file in the project's folder.")
+        Next
+        Dim InProject = Function(File As String) IO.Path.Combine(OpenedLocation, File)
+        Dim Defaults As DefaultFileSet = DefaultResxLookup.GetFileSet(Config.DefaultSet)
+        Dim DefaultData = Function(Kind As DefaultFile) As Byte()
+                              If Defaults Is Nothing Then Throw New IO.InvalidDataException("The project's episode has no default files.")
+                              Return CType(Defaults.File(Kind), IO.MemoryStream).ToArray()
+                          End Function
+
+        Levels = GalaxyLevelSet.FromFiles(InProject(Config.MapFiles.GameMaps), InProject(Config.MapFiles.MapHead), Config.MapType, If(Config.MapType = "Huffman", InProject(Config.MapFiles.MapDict), Nothing))
+        TileInfo = New GalaxyTiles
+        With Config.TileInfoLoader
+            If .UseTileinfo Then
+                Dim Data As Byte() = If(.InMemory, DefaultData(DefaultFile.TileInfo), IO.File.ReadAllBytes(InProject(If(.InMaphead, Config.MapFiles.MapHead, Config.MapFiles.TileInfo))))
+                TileInfo = GalaxyTiles.FromBytes(Data, If(.InMaphead And Not .InMemory, 402, 0), Config.EgaSettings.BackTileCount, Config.EgaSettings.ForeTileCount)
+            End If
+        End With
+        Dim Files As AbiatharFileConfig.GraphFileConfig = Config.GraphicsFiles
+        Dim Tiles As IAbiatharGraphics
+        If Files Is Nothing OrElse Files.UseBitmap OrElse Files.EgaGraph = "" Then
+            Tiles = New BitmapGraphics With {
+                .UnmaskedBmp = New Bitmap(New IO.MemoryStream(DefaultData(DefaultFile.Head_UBMP))),
+                .MaskedBmp = New Bitmap(New IO.MemoryStream(DefaultData(DefaultFile.Head_MBMP)))}
+        Else
+            Dim Chunks As GalaxyGraphicsChunkSettings = DefaultResxLookup.ChunkSettings(Config)
+            Tiles = New EgaGraphics With {.EgaSettings = Chunks, .EgaResources = GalaxyGraphics.FromFiles(InProject(Files.EgaGraph), InProject(Files.EgaHead), InProject(Files.EgaDict), Chunks)}
+        End If
+        Graphics = New AbiatharGraphics With {.MainGraphics = Tiles}
+        Graphics.SetPalette(Nothing)
+        TileProperty.LoadPropertyLists(Config)
+        LastKnownInfoplane = Config.InfoplaneTileCount
+        BackgroundAnimHelper.SwapFields = Config.SwapBackgroundTileinfoFields
+        TileCache = Nothing
+        SetCurLevel(If(Levels.Levels.Count = 0, -1, Levels.Levels.Keys.Min()))
+        SetCurTool(Nothing, False)
+        SetCurTileTool(Nothing, False)
+        UpdateTitleBar()
+        UpdateSelTiles()
+        ' The picture over the viewer stands in for a level while no project is open
+        PictAuthor.Visible = False
+    End Sub
+
+    ''' <summary>
+    ''' Makes a new project from the New Project dialog's settings: the episode's default files it chose to dump are
+    ''' written into its folder, the extensions add their sections, and the project file is written and opened
+    ''' </summary>
+    Public Function CreateProject(ByVal Config As AbiatharFileConfig, ByVal FileName As String) As Boolean
+        If Not CloseWorkingSet(False) Then Return False
+        Try
+            DumpDefaults(Config)
+            Config.CreationInfo.Directory = ResourceFolder(Config.CreationInfo.Directory, FileName)
+            Dim Sections As New Dictionary(Of String, BriberiaConfig) From {{"Core", Config}}
+            DoEventBus(New AbiatharRegisterFileConfigEvent(WireupStateWrapper, Sections))
+            WriteProjectFile(New AbiatharDependencyFile With {.Config = Sections}, FileName)
+        Catch Ex As Exception
+            MsgBox("The project could not be created: " & Ex.Message, MsgBoxStyle.Critical)
+            Return False
+        End Try
+        Return OpenProject(FileName)
+    End Function
+
+    ''' <summary>
+    ''' The resource folder as the project file keeps it: "" beside the project file, so the two can move together,
+    ''' else its full path
+    ''' </summary>
+    Private Shared Function ResourceFolder(ByVal Folder As String, ByVal ProjectFile As String) As String
+        Folder = IO.Path.GetFullPath(Folder).TrimEnd(IO.Path.DirectorySeparatorChar)
+        Return If(Folder = IO.Path.GetDirectoryName(IO.Path.GetFullPath(ProjectFile)), "", Folder)
+    End Function
+
+    ''' <summary>
+    ''' Writes the episode's default level files and tile info into the new project's folder where the New Project
+    ''' dialog chose to dump them; tile info kept with MAPHEAD goes after its offsets
+    ''' </summary>
+    Private Shared Sub DumpDefaults(ByVal Config As AbiatharFileConfig)
+        Dim Defaults As DefaultFileSet = DefaultResxLookup.GetFileSet(Config.DefaultSet)
+        Dim Dump = Sub(Kind As DefaultFile, Name As String, AfterOffsets As Boolean)
+                       Using Target As New IO.FileStream(IO.Path.Combine(Config.CreationInfo.Directory, Name), If(AfterOffsets, IO.FileMode.OpenOrCreate, IO.FileMode.Create))
+                           If AfterOffsets Then Target.SetLength(402) : Target.Seek(0, IO.SeekOrigin.End)
+                           Defaults.File(Kind).CopyTo(Target)
+                       End Using
+                   End Sub
+        If Config.CreationInfo.MapSource = AbiatharFileConfig.ResxSource.Dump Then
+            Dump(DefaultFile.GameMaps, Config.MapFiles.GameMaps, False)
+            Dump(DefaultFile.MapHead, Config.MapFiles.MapHead, False)
+            If Config.MapType = "Huffman" Then Dump(DefaultFile.MapDict, Config.MapFiles.MapDict, False)
+        End If
+        If Config.TileInfoLoader.UseTileinfo And Config.CreationInfo.TileinfoSource = AbiatharFileConfig.ResxSource.Dump Then
+            Dump(DefaultFile.TileInfo, If(Config.TileInfoLoader.InMaphead, Config.MapFiles.MapHead, Config.MapFiles.TileInfo), Config.TileInfoLoader.InMaphead)
+        End If
     End Sub
 
     ''' <summary>
@@ -669,6 +810,8 @@ Partial Public Class Main
         UpdateLevelsList()
         UpdateLevelLabel()
         Text = "Abiathar"
+        PictAuthor.Visible = True
+        UpdateSelTiles()
         Repaint(True, False, False)
         Return True
     End Function
@@ -729,6 +872,130 @@ Partial Public Class Main
         Lines.Add("%end")
         Return String.Join(vbCrLf, Lines)
     End Function
+#End Region
+
+#Region "File menu"
+    ''' <summary>
+    ''' The project file to open, or to save a new project as; "" when the user cancels
+    ''' </summary>
+    Private Function AskProjectFile(ByVal IsSave As Boolean, ByVal Folder As String) As String
+        Using Dialog = CreateFileDialog(IsSave)
+            Dialog.Title = If(IsSave, "Save the new project as", "Open a project")
+            Dialog.Filter = "Abiathar projects|*.adeps"
+            Dialog.DefaultExt = "adeps"
+            Dialog.CheckFileExists = Not IsSave
+            Dialog.InitialDirectory = Folder
+            Return If(Dialog.ShowDialog(Me) = DialogResult.OK, Dialog.FileName, "")
+        End Using
+    End Function
+
+    Private Sub GatherToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles GatherToolStripMenuItem.Click
+        If DependencyGatherer.ShowDialog(Me) <> DialogResult.OK OrElse DependencyGatherer.DepsFile Is Nothing Then Return
+        Dim Config As AbiatharFileConfig = DependencyGatherer.DepsFile
+        Dim FileName As String = AskProjectFile(True, Config.CreationInfo.Directory)
+        If FileName <> "" Then CreateProject(Config, FileName)
+    End Sub
+
+    Private Sub OpenToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles OpenToolStripMenuItem.Click
+        Dim FileName As String = AskProjectFile(False, OpenedLocation)
+        If FileName <> "" Then OpenProject(FileName)
+    End Sub
+
+    Private Sub SaveToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SaveToolStripMenuItem.Click
+        If AbiatharFile IsNot Nothing Then SaveWorkingSet()
+    End Sub
+
+    Private Sub CloseToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CloseToolStripMenuItem.Click
+        CloseWorkingSet(False)
+    End Sub
+
+    Private Sub ExitToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ExitToolStripMenuItem.Click
+        Close()
+    End Sub
+
+    ''' <summary>
+    ''' The window closes only once the project does (the user may keep it open); then the extensions are told
+    ''' </summary>
+    Private Sub Main_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+        e.Cancel = Not CloseWorkingSet(True)
+        If Not e.Cancel Then DoEventBus(New AbiatharClosingEvent(WireupStateWrapper))
+    End Sub
+
+    ''' <summary>
+    ''' The New Project dialog on the open project's episode, folder and files: the files chosen replace the project's,
+    ''' the project file is written and the project opened again from them
+    ''' </summary>
+    Private Sub ReconfigToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ReconfigToolStripMenuItem.Click
+        If AbiatharFile Is Nothing Then Return
+        Dim Project As AbiatharDependencyFile = AbiatharFile, FileName As String = AbiatharPath, Config As AbiatharFileConfig = FileConfig
+        Dim Prefill As EventHandler = Sub()
+                                          With DependencyGatherer
+                                              Dim Episode As Integer = .ProfConf.Profiles.FindIndex(Function(p) p.Defaults.DefaultSet = Config.DefaultSet And p.Defaults.MapType = Config.MapType)
+                                              If Episode >= 0 Then .ComboEpisode.SelectedIndex = Episode
+                                              .TextFolder.Text = OpenedLocation
+                                              .CheckDumpMaps.Checked = False
+                                              .CheckDumpGraphics.Checked = Config.GraphicsFiles Is Nothing OrElse Config.GraphicsFiles.UseBitmap OrElse Config.GraphicsFiles.EgaGraph = ""
+                                              If Not .CheckDumpGraphics.Checked Then
+                                                  .ComboEgagraph.Text = Config.GraphicsFiles.EgaGraph
+                                                  .ComboEgahead.Text = Config.GraphicsFiles.EgaHead
+                                                  .ComboEgadict.Text = Config.GraphicsFiles.EgaDict
+                                              End If
+                                              .ComboGamemaps.Text = Config.MapFiles.GameMaps
+                                              .ComboMaphead.Text = Config.MapFiles.MapHead
+                                              .ComboMapdict.Text = Config.MapFiles.MapDict
+                                              With Config.TileInfoLoader
+                                                  DependencyGatherer.ComboMetamap.SelectedIndex = Math.Min(DependencyGatherer.ComboMetamap.Items.Count - 1, If(Not .UseTileinfo, 0, If(.InMemory, 3, If(.InMaphead, 2, 1))))
+                                              End With
+                                              .ComboTileinfo.Text = Config.MapFiles.TileInfo
+                                          End With
+                                      End Sub
+        AddHandler DependencyGatherer.Shown, Prefill
+        Dim Answer As DialogResult = DependencyGatherer.ShowDialog(Me)
+        RemoveHandler DependencyGatherer.Shown, Prefill
+        If Answer <> DialogResult.OK OrElse DependencyGatherer.DepsFile Is Nothing OrElse Not CloseWorkingSet(False) Then Return
+        With DependencyGatherer.DepsFile
+            Try
+                DumpDefaults(DependencyGatherer.DepsFile)
+            Catch Ex As Exception
+                MsgBox("The default files could not be written: " & Ex.Message, MsgBoxStyle.Critical)
+                Return
+            End Try
+            Config.CreationInfo.Directory = ResourceFolder(.CreationInfo.Directory, FileName)
+            Config.MapFiles = .MapFiles
+            Config.TileInfoLoader = .TileInfoLoader
+            Config.GraphicsFiles = .GraphicsFiles
+        End With
+        WriteProjectFile(Project, FileName)
+        OpenProject(FileName)
+    End Sub
+#End Region
+
+#Region "Keys"
+    ''' <summary>
+    ''' The keys the menus show (their items have no shortcut keys of their own) click the items
+    ''' </summary>
+    ''' <summary>
+    ''' With no control to take it, the window takes the keyboard itself when it is active again (after a dialog), so
+    ''' the keys keep reaching Main_KeyDown
+    ''' </summary>
+    Private Sub Main_Activated(sender As Object, e As EventArgs) Handles Me.Activated
+        If ActiveControl Is Nothing Then Focus()
+    End Sub
+
+    Private Sub Main_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+        Dim Item As ToolStripMenuItem = Nothing
+        Select Case e.KeyData
+            Case Keys.N : Item = GatherToolStripMenuItem
+            Case Keys.O : Item = OpenToolStripMenuItem
+            Case Keys.S : Item = SaveToolStripMenuItem
+            Case Keys.Control Or Keys.X : Item = CloseToolStripMenuItem
+            Case Keys.F12 : Item = ConfigurationToolStripMenuItem
+        End Select
+        If Item Is Nothing Then Return
+        e.Handled = True
+        e.SuppressKeyPress = True
+        Item.PerformClick()
+    End Sub
 #End Region
 
     Partial Public Class StateManager

@@ -77,14 +77,14 @@ Public Module SampleGame
     Public Sub Write(Folder As String)
         Directory.CreateDirectory(Folder)
         Dim Dict As Byte() = NullDictionary()
-        ' Graphics: three unmasked tiles, two masked tiles, the other chunks missing
+        ' Graphics: the first 64 unmasked tiles and 256 masked tiles (enough for the levels), the other chunks missing
         Dim Graph As New MemoryStream(), Head As New MemoryStream()
         For Chunk = 0 To ForeTileStart + ForeTileCount
             Dim Data As Byte() = Nothing
-            If Chunk >= BackTileStart And Chunk < BackTileStart + 3 Then
+            If Chunk >= BackTileStart And Chunk < BackTileStart + 64 Then
                 Dim T As Integer = Chunk - BackTileStart
                 Data = Planar(Function(x, y) TileColor(T, x, y), Nothing)
-            ElseIf Chunk >= ForeTileStart And Chunk < ForeTileStart + 2 Then
+            ElseIf Chunk >= ForeTileStart And Chunk < ForeTileStart + 256 Then
                 Dim T As Integer = Chunk - ForeTileStart
                 Data = Planar(Function(x, y) TileColor(T, x, y), AddressOf MaskBit)
             End If
