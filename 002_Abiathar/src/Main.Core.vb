@@ -124,7 +124,12 @@ Partial Public Class Main
         End With
         HighlightCurTile = GeneralConfig.ShowAdvancedMenuOptions.HighlightCurrentTile
         CurrentTileToolStripMenuItem.Checked = HighlightCurTile
+        For Each PlaneName In {LabelBackground, LabelForeground, LabelInfoplane}
+            PlaneName.Visible = GeneralConfig.ShowPlaneNameLabels
+        Next
         With GeneralConfig.ShowAdvancedMenuOptions
+            CurrentTileToolStripMenuItem.Visible = .HighlightCurrentTile
+            HideLockedToolStripMenuItem.Visible = .DowngradeLocked
             CrashNowToolStripMenuItem.Visible = .DebugCrash
             CacheAllToolStripMenuItem.Visible = .CacheAll
             HaveBetaKeyToolStripMenuItem.Visible = .BetaTester
@@ -138,6 +143,8 @@ Partial Public Class Main
         AddHandler FindToolCheckBox.CheckedChanged, Sub() EnableFindPulse()
         FindToolStatusItem = New ToolStripControlHost(FindToolCheckBox) With {.Visible = False}
         StatusStrip.Items.AddRange({FindToolSeparators(0), FindToolStatusItem, FindToolSeparators(1)})
+        ZoomLabel = New ToolStripStatusLabel(PixelsPerTile & " px/tile")
+        StatusStrip.Items.Insert(StatusStrip.Items.IndexOf(LabelLevelName) + 1, ZoomLabel)
 
         For Plane As Byte = 0 To 2
             SetPlaneState(Plane, PlaneState.Active)
@@ -195,7 +202,7 @@ Partial Public Class Main
     ''' </summary>
     Public Shared Sub UpdateSelTiles()
         Dim Bays As PictureBox() = {My.Forms.Main.TileBackground, My.Forms.Main.TileForeground, My.Forms.Main.TileInfoplane}
-        Dim Labels As Label() = {My.Forms.Main.LabelBackground, My.Forms.Main.LabelForeground, My.Forms.Main.LabelInfoplane}
+        Dim Labels As Label() = {My.Forms.Main.LabelTileBackground, My.Forms.Main.LabelTileForeground, My.Forms.Main.LabelTileInfoplane}
         For Plane As Byte = 0 To 2
             Bays(Plane).Image = GetCachedTile(Plane, SelTile(Plane))
             Bays(Plane).SizeMode = PictureBoxSizeMode.Zoom
@@ -417,7 +424,7 @@ Partial Public Class Main
     Public Shared Sub LockViewWindow()
         If CurLevel Is Nothing OrElse Not LevelViewStates.ContainsKey(CurLevelID) Then Return
         Dim View As LevelViewSettings = LevelViewStates(CurLevelID)
-        Dim Across As Integer = My.Forms.Main.StdViewer.Width \ PixelsPerTile, Down As Integer = My.Forms.Main.StdViewer.Height \ PixelsPerTile
+        Dim Across As Integer = LevelViewer.Width \ PixelsPerTile, Down As Integer = LevelViewer.Height \ PixelsPerTile
         Dim Slack As Integer = If(GeneralConfig.FreeScroll, Math.Min(Across, Down) \ 2, 0)
         View.OffsetX = Math.Min(Slack, Math.Max(Math.Min(0, Across - CurLevel.Width) - Slack, View.OffsetX))
         View.OffsetY = Math.Min(Slack, Math.Max(Math.Min(0, Down - CurLevel.Height) - Slack, View.OffsetY))
@@ -455,7 +462,6 @@ Partial Public Class Main
             My.Forms.Main.StdViewer.Invalidate()
             My.Forms.Main.PanelLevelView.Invalidate()
             My.Forms.Main.PanelTiles.Invalidate()
-            If HasDetachedTileset Then DetachTileset.PanelTiles.Invalidate()
         End If
         If SelTiles Then UpdateSelTiles()
     End Sub
@@ -506,8 +512,11 @@ Partial Public Class Main
             For Each Plane In View.Planes
                 DrawPlane(G, Plane, PPT, 0, View.OffsetY)
             Next
+            If TileMouseLocHilite And TileMouseLastPlace.HasValue Then HighlightTile(G, TileMouseLastPlace.Value.X, TileMouseLastPlace.Value.Y + View.OffsetY, PPT)
         ElseIf CurLevel IsNot Nothing Then
-            RenderLevelInViewer(Sender, G, LevelViewStates(CurLevelID), PPT, True, False)
+            Dim View As LevelViewSettings = LevelViewStates(CurLevelID)
+            RenderLevelInViewer(Sender, G, View, PPT, True, False)
+            If LevelMouseLocHilite And LevelMouseLastPlace.HasValue Then HighlightTile(G, LevelMouseLastPlace.Value.X + View.OffsetX, LevelMouseLastPlace.Value.Y + View.OffsetY, PPT)
         End If
         If ShowGrid Then
             Using GridPen As New Pen(Color.FromArgb(GeneralConfig.Colors.Grid))
@@ -522,10 +531,19 @@ Partial Public Class Main
     End Sub
 
     ''' <summary>
+    ''' Marks the tile under the mouse (at X, Y tiles in the viewer)
+    ''' </summary>
+    Private Shared Sub HighlightTile(ByVal G As Graphics, ByVal X As Integer, ByVal Y As Integer, ByVal PPT As Integer)
+        Using Highlight As New SolidBrush(Color.FromArgb(GeneralConfig.Colors.MouseoverTileHighlight))
+            G.FillRectangle(Highlight, X * PPT, Y * PPT, PPT, PPT)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Sends the last mouse position to the tools again
     ''' </summary>
     Public Shared Sub FireMouseover()
-        Dim Viewer As BufferedPanel = My.Forms.Main.StdViewer
+        Dim Viewer As BufferedPanel = LevelViewer
         Dim At As Point = Viewer.PointToClient(Control.MousePosition)
         Viewer.FireMouseover(New MouseEventArgs(Control.MouseButtons, 0, At.X, At.Y, 0))
     End Sub
@@ -562,38 +580,21 @@ Partial Public Class Main
     End Sub
 
     ''' <summary>
-    ''' Shows the palettes in a window of their own beside the level, or back in the viewer
+    ''' Shows the palette beside the level in the window (simultaneous mode), or the level or palette alone in the viewer
     ''' </summary>
     Public Shared Sub SetDetachedTileset(ByVal Detached As Boolean)
         If Detached = HasDetachedTileset Then Return
         HasDetachedTileset = Detached
         My.Forms.Main.DetachToolStripMenuItem.Checked = Detached
-        If Detached Then
-            ShowingTileset = False
-            DetachTileset.Show(My.Forms.Main)
-        Else
-            DetachTileset.ClosingKN = True
-            DetachTileset.Close()
-        End If
+        ' The level and the palette side by side in the window
+        My.Forms.Main.StdViewer.Visible = Not Detached
+        My.Forms.Main.PanelLevelView.Visible = Detached
+        My.Forms.Main.PanelTiles.Visible = Detached
+        ShowingTileset = False
+        FocusTileset = False
+        If Detached Then TlsPixelsPerTile = My.Forms.Main.PanelTiles.Width \ 18
+        UpdateToolInfo()
         Repaint(True, False, False)
-    End Sub
-
-    ''' <summary>
-    ''' A click on a palette goes to the tileset tool, at the palette position under the mouse
-    ''' </summary>
-    Public Shared Sub TilePaletteClick(ByVal Sender As Object, ByVal E As MouseEventArgs, ByVal Pane As Integer)
-        If AbiatharFile Is Nothing OrElse CurTileTool Is Nothing OrElse Not CurTileTool.HandlesTileClick Then Return
-        Dim X As Integer = E.X \ TlsPixelsPerTile, Y As Integer = E.Y \ TlsPixelsPerTile - TilesetOffsetY
-        If X < 0 Or Y < 0 Then Return
-        CurTileTool.TileClick(X, Y, E.Button = MouseButtons.Right, WireupStateWrapper)
-        Repaint(True, False, False)
-    End Sub
-
-    Public Shared Sub TilePaletteMouseOver(ByVal Sender As Object, ByVal E As MouseEventArgs, ByVal Pane As Integer)
-        If AbiatharFile Is Nothing OrElse CurTileTool Is Nothing OrElse Not CurTileTool.HandlesTileMouseMove Then Return
-        Dim X As Integer = E.X \ TlsPixelsPerTile, Y As Integer = E.Y \ TlsPixelsPerTile - TilesetOffsetY
-        If X < 0 Or Y < 0 Then Return
-        CurTileTool.TileMouseMove(X, Y, E.Button = MouseButtons.Left, E.Button = MouseButtons.Right, WireupStateWrapper)
     End Sub
 
     ''' <summary>
@@ -688,32 +689,15 @@ Partial Public Class Main
             If Not IsRelativeSubPath(Listed) Then Throw New IO.InvalidDataException(Listed & " is not a file in the project's folder.")
         Next
         Dim InProject = Function(File As String) IO.Path.Combine(OpenedLocation, File)
-        Dim Defaults As DefaultFileSet = DefaultResxLookup.GetFileSet(Config.DefaultSet)
-        Dim DefaultData = Function(Kind As DefaultFile) As Byte()
-                              If Defaults Is Nothing Then Throw New IO.InvalidDataException("The project's episode has no default files.")
-                              Return CType(Defaults.File(Kind), IO.MemoryStream).ToArray()
-                          End Function
-
         Levels = GalaxyLevelSet.FromFiles(InProject(Config.MapFiles.GameMaps), InProject(Config.MapFiles.MapHead), Config.MapType, If(Config.MapType = "Huffman", InProject(Config.MapFiles.MapDict), Nothing))
         TileInfo = New GalaxyTiles
         With Config.TileInfoLoader
             If .UseTileinfo Then
-                Dim Data As Byte() = If(.InMemory, DefaultData(DefaultFile.TileInfo), IO.File.ReadAllBytes(InProject(If(.InMaphead, Config.MapFiles.MapHead, Config.MapFiles.TileInfo))))
+                Dim Data As Byte() = If(.InMemory, DefaultData(Config, DefaultFile.TileInfo), IO.File.ReadAllBytes(InProject(If(.InMaphead, Config.MapFiles.MapHead, Config.MapFiles.TileInfo))))
                 TileInfo = GalaxyTiles.FromBytes(Data, If(.InMaphead And Not .InMemory, 402, 0), Config.EgaSettings.BackTileCount, Config.EgaSettings.ForeTileCount)
             End If
         End With
-        Dim Files As AbiatharFileConfig.GraphFileConfig = Config.GraphicsFiles
-        Dim Tiles As IAbiatharGraphics
-        If Files Is Nothing OrElse Files.UseBitmap OrElse Files.EgaGraph = "" Then
-            Tiles = New BitmapGraphics With {
-                .UnmaskedBmp = New Bitmap(New IO.MemoryStream(DefaultData(DefaultFile.Head_UBMP))),
-                .MaskedBmp = New Bitmap(New IO.MemoryStream(DefaultData(DefaultFile.Head_MBMP)))}
-        Else
-            Dim Chunks As GalaxyGraphicsChunkSettings = DefaultResxLookup.ChunkSettings(Config)
-            Tiles = New EgaGraphics With {.EgaSettings = Chunks, .EgaResources = GalaxyGraphics.FromFiles(InProject(Files.EgaGraph), InProject(Files.EgaHead), InProject(Files.EgaDict), Chunks)}
-        End If
-        Graphics = New AbiatharGraphics With {.MainGraphics = Tiles}
-        Graphics.SetPalette(Nothing)
+        LoadGraphics(Config)
         TileProperty.LoadPropertyLists(Config)
         LastKnownInfoplane = Config.InfoplaneTileCount
         BackgroundAnimHelper.SwapFields = Config.SwapBackgroundTileinfoFields
@@ -725,6 +709,35 @@ Partial Public Class Main
         UpdateSelTiles()
         ' The picture over the viewer stands in for a level while no project is open
         PictAuthor.Visible = False
+    End Sub
+
+    ''' <summary>
+    ''' A default file of the project's episode
+    ''' </summary>
+    Private Shared Function DefaultData(ByVal Config As AbiatharFileConfig, ByVal Kind As DefaultFile) As Byte()
+        Dim Defaults As DefaultFileSet = DefaultResxLookup.GetFileSet(Config.DefaultSet)
+        If Defaults Is Nothing Then Throw New IO.InvalidDataException("The project's episode has no default files.")
+        Return CType(Defaults.File(Kind), IO.MemoryStream).ToArray()
+    End Function
+
+    ''' <summary>
+    ''' Loads the project's tile pictures into Graphics: from EGAGRAPH, or from the episode's default bitmaps when the
+    ''' project names no EGAGRAPH
+    ''' </summary>
+    Private Shared Sub LoadGraphics(ByVal Config As AbiatharFileConfig)
+        Dim Files As AbiatharFileConfig.GraphFileConfig = Config.GraphicsFiles
+        Dim Tiles As IAbiatharGraphics
+        If Files Is Nothing OrElse Files.UseBitmap OrElse Files.EgaGraph = "" Then
+            Tiles = New BitmapGraphics With {
+                .UnmaskedBmp = New Bitmap(New IO.MemoryStream(DefaultData(Config, DefaultFile.Head_UBMP))),
+                .MaskedBmp = New Bitmap(New IO.MemoryStream(DefaultData(Config, DefaultFile.Head_MBMP)))}
+        Else
+            Dim Chunks As GalaxyGraphicsChunkSettings = DefaultResxLookup.ChunkSettings(Config)
+            Dim InProject = Function(File As String) IO.Path.Combine(OpenedLocation, File)
+            Tiles = New EgaGraphics With {.EgaSettings = Chunks, .EgaResources = GalaxyGraphics.FromFiles(InProject(Files.EgaGraph), InProject(Files.EgaHead), InProject(Files.EgaDict), Chunks)}
+        End If
+        Graphics = New AbiatharGraphics With {.MainGraphics = Tiles}
+        Graphics.SetPalette(Nothing)
     End Sub
 
     ''' <summary>
@@ -983,6 +996,13 @@ Partial Public Class Main
     End Sub
 
     Private Sub Main_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+        Dim OnPalette As Boolean = ShowingTileset Or (HasDetachedTileset And FocusTileset)
+        ' The current tool of the pane in use may take the key first
+        If AbiatharFile IsNot Nothing AndAlso If(OnPalette, CurTileTool IsNot Nothing AndAlso CurTileTool.HandlesKeyPress AndAlso CurTileTool.KeyPress(e.KeyCode, e.Control, e.Alt, e.Shift, WireupStateWrapper),
+                                                 CurTool IsNot Nothing AndAlso CurTool.HandlesKeyPress AndAlso CurTool.KeyPress(e.KeyCode, e.Control, e.Alt, e.Shift, WireupStateWrapper)) Then
+            e.Handled = True
+            Return
+        End If
         Dim Item As ToolStripMenuItem = Nothing
         Select Case e.KeyData
             Case Keys.N : Item = GatherToolStripMenuItem
@@ -990,11 +1010,42 @@ Partial Public Class Main
             Case Keys.S : Item = SaveToolStripMenuItem
             Case Keys.Control Or Keys.X : Item = CloseToolStripMenuItem
             Case Keys.F12 : Item = ConfigurationToolStripMenuItem
+            Case Keys.Oemplus, Keys.Oemplus Or Keys.Shift, Keys.Add : Item = ZoomInToolStripMenuItem
+            Case Keys.OemMinus, Keys.Subtract : Item = ZoomOutToolStripMenuItem
+            Case Keys.Y : Item = GridToolStripMenuItem
+            Case Keys.L : Item = LinksToolStripMenuItem
+            Case Keys.B : Item = TilePropertiesToolStripMenuItem
+            Case Keys.H : Item = FindHighlightToolStripMenuItem
+            Case Keys.OemPipe : If Not OnPalette Then Item = ZipToToolStripMenuItem
+            Case Keys.OemCloseBrackets : Item = ExportImageToolStripMenuItem
+            Case Keys.Shift Or Keys.Enter : Item = ReloadToolStripMenuItem
+            Case Keys.F1 : Item = EditingToolStripMenuItem
+            Case Keys.F2 : Item = VisibleToolStripMenuItem
+            Case Keys.F3 : Item = HiddenToolStripMenuItem
+            Case Keys.F5 : Item = EditingToolStripMenuItem1
+            Case Keys.F6 : Item = VisibleToolStripMenuItem1
+            Case Keys.F7 : Item = HiddenToolStripMenuItem1
+            Case Keys.F9 : Item = EditingToolStripMenuItem2
+            Case Keys.F10 : Item = VisibleToolStripMenuItem2
+            Case Keys.F11 : Item = HiddenToolStripMenuItem2
+            Case Keys.Alt Or Keys.D1 : Item = EnterIDBack
+            Case Keys.Alt Or Keys.D2 : Item = EnterIDFore
+            Case Keys.Alt Or Keys.D3 : Item = EnterIDInfo
+            Case Keys.M : Item = LoneEditingToolStripMenuItem
+            Case Keys.D7, Keys.NumPad7 : Item = BackgroundToolStripMenuItem1
+            Case Keys.D8, Keys.NumPad8 : Item = ForegroundToolStripMenuItem1
+            Case Keys.D9, Keys.NumPad9 : Item = InfoplaneToolStripMenuItem1
+            Case Keys.Space : Item = LevelViewToolStripMenuItem
+            Case Keys.I : Item = AssimilateInfoplaneToolStripMenuItem
+            Case Keys.T : Item = DetachToolStripMenuItem
+            Case Keys.D1, Keys.D2, Keys.D3, Keys.NumPad1, Keys.NumPad2, Keys.NumPad3
+                ' Over a palette they show that palette; over the level they toggle that plane
+                Dim Plane As Integer = (e.KeyCode - Keys.D1) Mod (Keys.NumPad1 - Keys.D1)
+                If OnPalette Then Item = {BackgroundToolStripMenuItem1, ForegroundToolStripMenuItem1, InfoplaneToolStripMenuItem1}(Plane) Else If AbiatharFile IsNot Nothing Then TogglePlane(Plane)
         End Select
-        If Item Is Nothing Then Return
+        If Item IsNot Nothing Then Item.PerformClick() Else If Not ViewKey(e) Then Return
         e.Handled = True
         e.SuppressKeyPress = True
-        Item.PerformClick()
     End Sub
 #End Region
 

@@ -1,0 +1,186 @@
+Imports System.Drawing
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Abiathar
+Imports Abiathar.Interop
+Imports FMod
+
+''' <summary>
+''' The level view and its input on the sample project: drawing, the mouse and keys, plane states and image export
+''' </summary>
+<Collection("Editor")>
+Public Class ViewTests
+    Private Shared Function OpenSample() As Main
+        Dim Folder = Path.Combine(Path.GetTempPath(), "abivw" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Folder)
+        File.WriteAllText(Path.Combine(Folder, "editor.aconf"), "<AbiatharCoreConfig><ShowDidYouKnow>False</ShowDidYouKnow></AbiatharCoreConfig>")
+        Dim Editor = EditorTests.StartEditor(Folder, Function() True)
+        ProjectTests.SampleProject(Editor, Path.Combine(Folder, "Game"))
+        Return Editor
+    End Function
+
+    Private Shared Sub Finish(Editor As Main)
+        Main.ChangesMade = False
+        Editor.Close()
+    End Sub
+
+    ''' <summary>Calls a protected On... method of a control, as the window system does</summary>
+    Friend Shared Sub Raise(Target As Control, Name As String, Args As EventArgs)
+        Target.GetType().GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Target, {Args})
+    End Sub
+
+    Friend Shared Sub Press(Editor As Main, Key As Keys)
+        Raise(Editor, "OnKeyDown", New KeyEventArgs(Key))
+    End Sub
+
+    Private Shared Function PaletteColor(Index As Integer) As Integer
+        Dim Entry = SixteenColorBitmap.DefaultPalette()(CByte(Index))
+        Return Color.FromArgb(Entry.Item1, Entry.Item2, Entry.Item3).ToArgb()
+    End Function
+
+    <Fact>
+    Public Sub LevelIsDrawnWithItsTilesAndWithoutHiddenPlanes()
+        Dim Editor = OpenSample()
+        Try
+            Press(Editor, Keys.F7)
+            Press(Editor, Keys.F11)
+            Using Picture = Main.LevelPicture(0)
+                Assert.Equal(New Size(64, 48), Picture.Size)
+                Assert.Equal(PaletteColor(SampleGame.TileColor(SampleGame.LevelTile(0, 2, 1, 0), 5, 3)), Picture.GetPixel(2 * 16 + 5, 16 + 3).ToArgb())
+            End Using
+            Press(Editor, Keys.F3)
+            Press(Editor, Keys.F5)
+            Using Picture = Main.LevelPicture(0)
+                Assert.Equal(PaletteColor(SampleGame.TileColor(SampleGame.LevelTile(0, 2, 1, 1), 1, 0)), Picture.GetPixel(2 * 16 + 1, 16).ToArgb())
+                Assert.Equal(Main.GeneralConfig.Colors.Background, Picture.GetPixel(2 * 16 + 5, 16 + 5).ToArgb())
+            End Using
+        Finally
+            Press(Editor, Keys.F1)
+            Press(Editor, Keys.F9)
+            Finish(Editor)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ClicksAndDragsReachTheToolAtTheTileUnderTheMouse()
+        Dim Editor = OpenSample()
+        Try
+            Press(Editor, Keys.OemMinus)
+            Assert.Equal(24, Main.PixelsPerTile)
+            Press(Editor, Keys.Right)
+            Assert.Equal(-1, CInt(Main.LevelViewStates(0).OffsetX))
+            Main.SelTile(0) = 5 : Main.SelTile(1) = 6 : Main.SelTile(2) = 7
+            Raise(Editor.StdViewer, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 2 * 24 + 5, 24 + 20, 0))
+            Assert.Equal({5, 6, 7}, Enumerable.Range(0, 3).Select(Function(p) CInt(Main.CurLevel.Data(3, 1, p))).ToArray())
+            Assert.Equal(CInt(SampleGame.LevelTile(0, 2, 1, 0)), CInt(Main.CurLevel.Data(2, 1, 0)))
+            ' A drag from the first to the third column of row 2 places a tile in each, even the one the mouse skipped
+            Raise(Editor.StdViewer, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 0 * 24 + 3, 2 * 24 + 3, 0))
+            Raise(Editor.StdViewer, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 2 * 24 + 3, 2 * 24 + 3, 0))
+            Assert.Equal({CInt(SampleGame.LevelTile(0, 0, 2, 0)), 5, 5, 5}, Enumerable.Range(0, 4).Select(Function(x) CInt(Main.CurLevel.Data(x, 2, 0))).ToArray())
+            Assert.True(Editor.LabelCoords.Visible)
+        Finally
+            Finish(Editor)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ScrollingAndZoomStayInTheirBounds()
+        Dim Editor = OpenSample()
+        Try
+            Main.GeneralConfig.FreeScroll = False
+            Main.Levels.Levels(9) = New GalaxyLevel(100, 50)
+            Main.SetCurLevel(9)
+            For i = 1 To 10
+                Press(Editor, Keys.Right Or Keys.Control Or Keys.Shift)
+            Next
+            Assert.Equal(Editor.StdViewer.Width \ Main.PixelsPerTile - 100, CInt(Main.LevelViewStates(9).OffsetX))
+            Press(Editor, Keys.Up)
+            Assert.Equal(0, CInt(Main.LevelViewStates(9).OffsetY))
+            Press(Editor, Keys.Back)
+            Assert.Equal(0, CInt(Main.LevelViewStates(9).OffsetX))
+            For i = 1 To 10
+                Press(Editor, Keys.Add)
+            Next
+            Assert.Equal(64, Main.PixelsPerTile)
+            For i = 1 To 10
+                Press(Editor, Keys.Subtract)
+            Next
+            Assert.Equal(4, Main.PixelsPerTile)
+            Assert.Equal("4 px/tile", Main.ZoomLabel.Text)
+            Press(Editor, Keys.PageUp)
+            Assert.Equal(3, Main.CurLevelID)
+        Finally
+            Main.GeneralConfig.FreeScroll = True
+            Finish(Editor)
+        End Try
+    End Sub
+
+    ''' <summary>Counts the plane state changes the event bus hands it</summary>
+    Public Class PlaneWatcher
+        Implements IAbiatharExtension
+        Public Changes As Integer
+        Public ReadOnly Property Metadata As AbiatharExtensionMetadata Implements IAbiatharExtension.Metadata
+            Get
+                Return New AbiatharExtensionMetadata With {.Name = "Watcher"}
+            End Get
+        End Property
+        <AbiatharEventBus>
+        Public Sub OnPlaneState(Change As AbiatharPlaneStateChangeEvent)
+            Changes += 1
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub PlaneStateChangesReachTheLabelTheMenuAndTheExtensions()
+        Dim Editor = OpenSample()
+        Dim Watcher As New PlaneWatcher
+        Editor.CacheEventBusStops(Watcher)
+        Try
+            Press(Editor, Keys.F2)
+            Assert.Equal("Locked", Editor.LabelBackgroundStatus.Text)
+            Assert.True(Editor.VisibleToolStripMenuItem.Checked)
+            Assert.False(Editor.EditingToolStripMenuItem.Checked)
+            Assert.Equal(1, Watcher.Changes)
+            Raise(Editor.LabelBackgroundStatus, "OnMouseClick", New MouseEventArgs(MouseButtons.Right, 1, 1, 1, 0))
+            Assert.Equal("Hidden", Editor.LabelBackgroundStatus.Text)
+            Raise(Editor.LabelForegroundStatus, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
+            Assert.Equal("Active", Editor.LabelForegroundStatus.Text)
+            Press(Editor, Keys.D2)
+            Assert.Equal("Locked", Editor.LabelForegroundStatus.Text)
+            Editor.HideLockedToolStripMenuItem.PerformClick()
+            Assert.Equal({2, 2, 0}, Main.PlaneStates.Select(Function(s) CInt(s)).ToArray())
+        Finally
+            Main.EventBusStops.RemoveAll(Function(s) s.Item3 Is Watcher)
+            Editor.FullEditingToolStripMenuItem.PerformClick()
+            Finish(Editor)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ExportImageAndRenderAllWriteTheLevelsByTheFileNamePattern()
+        Dim Editor = OpenSample()
+        Dim Folder = Path.Combine(Main.OpenedLocation, "pictures")
+        Directory.CreateDirectory(Folder)
+        Dim Settings = Main.GeneralConfig.BitmapExporter
+        Try
+            Settings.AutoFilename = Path.Combine("%d", "pictures", "%n %l.png")
+            Settings.SuppressConfirm = True
+            Settings.ClipLevelBorders = True
+            Main.Levels.Levels(3) = New GalaxyLevel(6, 5) With {.Name = "Bordered"}
+            Main.Levels.Levels(3).Data(2, 2, 0) = 1
+            Main.SetCurLevel(3)
+            Press(Editor, Keys.OemCloseBrackets)
+            Using Picture As New Bitmap(Path.Combine(Folder, "3 Bordered.png"))
+                Assert.Equal(New Size(32, 16), Picture.Size)
+                Assert.Equal(PaletteColor(SampleGame.TileColor(1, 4, 4)), Picture.GetPixel(4, 4).ToArgb())
+            End Using
+            Editor.RenderAllToolStripMenuItem.PerformClick()
+            Assert.True(File.Exists(Path.Combine(Folder, "0 Sample Level.png")))
+        Finally
+            Settings.AutoFilename = ""
+            Settings.SuppressConfirm = False
+            Settings.ClipLevelBorders = False
+            Finish(Editor)
+        End Try
+    End Sub
+End Class
