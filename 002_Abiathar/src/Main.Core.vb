@@ -834,8 +834,7 @@ Partial Public Class Main
     ''' </summary>
     Public Function SetupAudio() As Boolean
         If AbiatharFile Is Nothing Then Return False
-        Dim Files As AbiatharFileConfig.AudioFilesConfig = FileConfig.AudioFiles
-        If Files.Audio <> "" And Files.AudioHed <> "" And Files.AudioDct <> "" Then Return True
+        If FileConfig.AudioFiles IsNot Nothing Then Return True
         Dim Ask = Function(Title As String) As String
                       Using Dialog = CreateFileDialog(False)
                           Dialog.Title = Title
@@ -848,9 +847,7 @@ Partial Public Class Main
         If Audio <> "" Then AudioHed = Ask("Choose the AUDIOHED file")
         If AudioHed <> "" Then AudioDct = Ask("Choose the AUDIODCT file")
         If AudioDct = "" Then Return False
-        Files.Audio = Audio
-        Files.AudioHed = AudioHed
-        Files.AudioDct = AudioDct
+        FileConfig.AudioFiles = New AbiatharFileConfig.AudioFilesConfig With {.Audio = Audio, .AudioHed = AudioHed, .AudioDct = AudioDct}
         ChangesMade = True
         Return True
     End Function
@@ -1003,6 +1000,10 @@ Partial Public Class Main
             e.Handled = True
             Return
         End If
+        If ToolKey(e, OnPalette) Then
+            e.Handled = True
+            Return
+        End If
         Dim Item As ToolStripMenuItem = Nothing
         Select Case e.KeyData
             Case Keys.N : Item = GatherToolStripMenuItem
@@ -1010,6 +1011,10 @@ Partial Public Class Main
             Case Keys.S : Item = SaveToolStripMenuItem
             Case Keys.Control Or Keys.X : Item = CloseToolStripMenuItem
             Case Keys.F12 : Item = ConfigurationToolStripMenuItem
+            Case Keys.Z : Item = UndoToolStripMenuItem
+            Case Keys.Shift Or Keys.Z : Item = RedoToolStripMenuItem
+            Case Keys.Control Or Keys.Alt Or Keys.Up : Item = ClipboardsToolStripMenuItem
+            Case Keys.Control Or Keys.Alt Or Keys.Down : Item = RetrieveClipboardToolStripMenuItem
             Case Keys.Oemplus, Keys.Oemplus Or Keys.Shift, Keys.Add : Item = ZoomInToolStripMenuItem
             Case Keys.OemMinus, Keys.Subtract : Item = ZoomOutToolStripMenuItem
             Case Keys.Y : Item = GridToolStripMenuItem

@@ -449,6 +449,57 @@ Partial Public Class Main
     End Sub
 #End Region
 
+#Region "Tools and undo"
+    ''' <summary>
+    ''' A tool's key (with its modifiers) chooses it for the pane in use; the current tool's key again, or Esc, goes back
+    ''' to the default tool. True when the key was one of them.
+    ''' </summary>
+    Private Shared Function ToolKey(ByVal e As KeyEventArgs, ByVal OnPalette As Boolean) As Boolean
+        Dim Matches = Function(Key As ToolShortcutKeys) Key IsNot Nothing AndAlso Key.KeyCode = e.KeyCode AndAlso Key.Control = e.Control AndAlso Key.Alt = e.Alt AndAlso Key.Shift = e.Shift
+        If OnPalette Then
+            Dim Tool As IAbiatharTilesetTool = LoadedTileTools.FirstOrDefault(Function(t) Matches(t.ShortcutKey))
+            If Tool Is Nothing And e.KeyData <> Keys.Escape Then Return False
+            SetCurTileTool(If(Tool Is CurTileTool, Nothing, Tool), True)
+        Else
+            Dim Tool As IAbiatharLevelTool = LoadedTools.FirstOrDefault(Function(t) Matches(t.ShortcutKey))
+            If Tool Is Nothing And e.KeyData <> Keys.Escape Then Return False
+            SetCurTool(If(Tool Is CurTool, Nothing, Tool), True)
+        End If
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Takes back the newest action, which Redo can do again
+    ''' </summary>
+    Private Sub UndoToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles UndoToolStripMenuItem.Click
+        If AbiatharFile Is Nothing OrElse UndoStack.Count = 0 Then Return
+        Dim Entry As Tuple(Of DateTime, IUndoableAction) = UndoStack.Pop()
+        Entry.Item2.Undo(WireupStateWrapper)
+        RedoStack.Push(Entry)
+        ChangesMade = True
+        Repaint(True, False, False)
+    End Sub
+
+    Private Sub RedoToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles RedoToolStripMenuItem.Click
+        If AbiatharFile Is Nothing OrElse RedoStack.Count = 0 Then Return
+        Dim Entry As Tuple(Of DateTime, IUndoableAction) = RedoStack.Pop()
+        Entry.Item2.Redo(WireupStateWrapper)
+        UndoStack.Push(Entry)
+        ChangesMade = True
+        Repaint(True, False, False)
+    End Sub
+
+    Private Sub AutoToolCancelToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AutoToolCancelToolStripMenuItem.Click
+        ToolsNoPersist = Not ToolsNoPersist
+        AutoToolCancelToolStripMenuItem.Checked = ToolsNoPersist
+    End Sub
+
+    Private Sub HighSpeedModeToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles HighSpeedModeToolStripMenuItem.Click
+        DisableUndo = Not DisableUndo
+        HighSpeedModeToolStripMenuItem.Checked = DisableUndo
+    End Sub
+#End Region
+
 #Region "Tileset menu"
     Private Sub PaletteItem_Click(sender As Object, e As EventArgs) Handles BackgroundToolStripMenuItem1.Click, ForegroundToolStripMenuItem1.Click, InfoplaneToolStripMenuItem1.Click
         If AbiatharFile Is Nothing Then Return

@@ -129,11 +129,11 @@ Public Class PathCreatorTool
     Public Function GetHypotheticalChanges(ByVal ExtraClicks As IEnumerable(Of UInt16)) As Generic.List(Of Tuple(Of UInt16, UInt16, Byte, UInt16, UInt16))
         Dim result As New List(Of Tuple(Of UInt16, UInt16, Byte, UInt16, UInt16))
         Dim directions As New List(Of Tuple(Of Point, StandardTools.ArrowDirections, Byte))
-        Dim PrevPoint As New Point
+        Dim PrevPoint As New Point(-1, -1)
         For Each Loc As UInt16 In Points.Concat(ExtraClicks)
             ' The first point only sets the start. Each later point adds a leg from the previous
             ' one.
-            If PrevPoint = Nothing Then
+            If PrevPoint.X < 0 Then
                 PrevPoint = New Point(Loc \ 256, Loc Mod 256)
             Else
                 Dim NewPoint As New Point(Loc \ 256, Loc Mod 256)

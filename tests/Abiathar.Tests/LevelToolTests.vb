@@ -10,7 +10,7 @@ Public Class LevelToolTests
     ''' <summary>
     ''' Starts the editor with a Keen 4 project holding level 0, 6 by 5, whose background tiles are X + 10 * Y
     ''' </summary>
-    Private Shared Function OpenProject() As Main
+    Friend Shared Function OpenProject() As Main
         Dim Folder = Path.Combine(Path.GetTempPath(), "abilt" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Folder)
         File.WriteAllText(Path.Combine(Folder, "editor.aconf"), "<AbiatharCoreConfig><ShowDidYouKnow>False</ShowDidYouKnow></AbiatharCoreConfig>")

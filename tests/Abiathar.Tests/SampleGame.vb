@@ -26,9 +26,9 @@ Public Module SampleGame
         Return Dict
     End Function
 
-    ''' <summary>Colour of pixel (X, Y) of unmasked tile T</summary>
+    ''' <summary>Colour of pixel (X, Y) of tile T: its number's low hex digit on the left half, the next on the right</summary>
     Public Function TileColor(T As Integer, X As Integer, Y As Integer) As Integer
-        Return (X + Y + T) Mod 16
+        Return If(X < 8, T Mod 16, (T \ 16) Mod 16)
     End Function
 
     ''' <summary>Whether pixel (X, Y) of a masked tile is transparent</summary>

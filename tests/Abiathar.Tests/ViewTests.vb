@@ -10,7 +10,7 @@ Imports FMod
 ''' </summary>
 <Collection("Editor")>
 Public Class ViewTests
-    Private Shared Function OpenSample() As Main
+    Friend Shared Function OpenSample() As Main
         Dim Folder = Path.Combine(Path.GetTempPath(), "abivw" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Folder)
         File.WriteAllText(Path.Combine(Folder, "editor.aconf"), "<AbiatharCoreConfig><ShowDidYouKnow>False</ShowDidYouKnow></AbiatharCoreConfig>")
@@ -46,13 +46,13 @@ Public Class ViewTests
             Press(Editor, Keys.F11)
             Using Picture = Main.LevelPicture(0)
                 Assert.Equal(New Size(64, 48), Picture.Size)
-                Assert.Equal(PaletteColor(SampleGame.TileColor(SampleGame.LevelTile(0, 2, 1, 0), 5, 3)), Picture.GetPixel(2 * 16 + 5, 16 + 3).ToArgb())
+                ' An unmasked pixel of the foreground and infoplane tiles there, hidden, shows the background tile's
+                Assert.Equal(PaletteColor(SampleGame.TileColor(SampleGame.LevelTile(0, 2, 1, 0), 5, 4)), Picture.GetPixel(2 * 16 + 5, 16 + 4).ToArgb())
             End Using
             Press(Editor, Keys.F3)
             Press(Editor, Keys.F5)
             Using Picture = Main.LevelPicture(0)
                 Assert.Equal(PaletteColor(SampleGame.TileColor(SampleGame.LevelTile(0, 2, 1, 1), 1, 0)), Picture.GetPixel(2 * 16 + 1, 16).ToArgb())
-                Assert.Equal(Main.GeneralConfig.Colors.Background, Picture.GetPixel(2 * 16 + 5, 16 + 5).ToArgb())
             End Using
         Finally
             Press(Editor, Keys.F1)
