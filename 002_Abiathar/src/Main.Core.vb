@@ -153,6 +153,7 @@ Partial Public Class Main
         UpdateLevelLabel()
         UpdateSelTiles()
         UpdateToolInfo()
+        AddHandler Application.Idle, AddressOf KeepKeyboard
     End Sub
 
     ''' <summary>
@@ -985,11 +986,15 @@ Partial Public Class Main
     ''' The keys the menus show (their items have no shortcut keys of their own) click the items
     ''' </summary>
     ''' <summary>
-    ''' With no control to take it, the window takes the keyboard itself when it is active again (after a dialog), so
-    ''' the keys keep reaching Main_KeyDown
+    ''' The active window takes the keyboard itself when none of its controls has it (as after a dialog closes), so the
+    ''' keys keep reaching Main_KeyDown
     ''' </summary>
-    Private Sub Main_Activated(sender As Object, e As EventArgs) Handles Me.Activated
-        If ActiveControl Is Nothing Then Focus()
+    Private Sub KeepKeyboard(sender As Object, e As EventArgs)
+        If ActiveForm Is Me AndAlso Not ContainsFocus Then Focus()
+    End Sub
+
+    Private Sub Main_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
+        RemoveHandler Application.Idle, AddressOf KeepKeyboard
     End Sub
 
     Private Sub Main_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
@@ -1015,6 +1020,12 @@ Partial Public Class Main
             Case Keys.Shift Or Keys.Z : Item = RedoToolStripMenuItem
             Case Keys.Control Or Keys.Alt Or Keys.Up : Item = ClipboardsToolStripMenuItem
             Case Keys.Control Or Keys.Alt Or Keys.Down : Item = RetrieveClipboardToolStripMenuItem
+            Case Keys.Insert : Item = AddToolStripMenuItem
+            Case Keys.Control Or Keys.Insert : Item = ImportToolStripMenuItem
+            Case Keys.Alt Or Keys.Insert : Item = ExportToolStripMenuItem
+            Case Keys.Shift Or Keys.Insert : Item = CopyToolStripMenuItem
+            Case Keys.Shift Or Keys.P : Item = PropertiesToolStripMenuItem
+            Case Keys.Delete : Item = DeleteToolStripMenuItem
             Case Keys.Oemplus, Keys.Oemplus Or Keys.Shift, Keys.Add : Item = ZoomInToolStripMenuItem
             Case Keys.OemMinus, Keys.Subtract : Item = ZoomOutToolStripMenuItem
             Case Keys.Y : Item = GridToolStripMenuItem
