@@ -168,6 +168,10 @@ Partial Public Class Main
             GeneralConfig.Save("editor.aconf")
             If Welcome.ShowDialog(Me) = DialogResult.OK Then StartTour()
         End If
+        ' An executable given on the command line (dropped on the editor) is unpacked
+        For Each Argument In My.Application.CommandLineArgs.Where(Function(a) IO.Path.GetExtension(a).ToLower() = ".exe")
+            UnLzExe(Argument)
+        Next
         If GeneralConfig.ShowDidYouKnow Then TimerTip.Start()
     End Sub
 
@@ -630,10 +634,40 @@ Partial Public Class Main
                 IO.File.WriteAllBytes(InProject(Config.MapFiles.TileInfo), TileInfo.ToBytes())
             End If
         End If
+        If Config.UseVeriMaps AndAlso GeneralConfig.VeriMapsCertPath <> "" Then
+            VeriMapsCert = New VeriMapsCertificate With {.Path = GeneralConfig.VeriMapsCertPath}
+            Try
+                VeriMapsCert.Sign(LevelFiles(), LevelFiles()(0) & ".vmsig")
+            Catch Ex As Exception
+                MsgBox("The levels were saved, but not signed: " & Ex.Message, MsgBoxStyle.Exclamation)
+            End Try
+        End If
+        ShowVeriMaps()
         WriteProjectFile(AbiatharFile, AbiatharPath)
         ChangesMade = False
         UndoStack.Clear()
         RedoStack.Clear()
+    End Sub
+
+    ''' <summary>
+    ''' The level files: GAMEMAPS, MAPHEAD, and MAPDICT for Huffman maps
+    ''' </summary>
+    Private Shared Function LevelFiles() As String()
+        Dim Files As AbiatharFileConfig.MapFileConfig = FileConfig.MapFiles
+        Return {Files.GameMaps, Files.MapHead, Files.MapDict}.Take(If(FileConfig.MapType = "Huffman", 3, 2)).Select(Function(f) IO.Path.Combine(OpenedLocation, f)).ToArray()
+    End Function
+
+    ''' <summary>
+    ''' The level files' VeriMaps signature (GAMEMAPS's name with .vmsig) in the status bar, where the project signs them
+    ''' or they are signed
+    ''' </summary>
+    Private Sub ShowVeriMaps()
+        Dim Signer As String = ""
+        Dim Verdict As VeriMapsCertificate.Verdict = VeriMapsCertificate.Check(LevelFiles(), LevelFiles()(0) & ".vmsig", Signer)
+        LabelVeriMaps.Visible = FileConfig.UseVeriMaps Or Verdict <> VeriMapsCertificate.Verdict.None
+        LabelVeriMaps.Image = {My.Resources.VmNone, My.Resources.VmGood, My.Resources.VmSelfSigned, My.Resources.VmBad}(Verdict)
+        LabelVeriMaps.Text = {"No VeriMaps signature", "Signed by " & Signer, "Self-signed by " & Signer, "The levels don't match their VeriMaps signature"}(Verdict)
+        VeriMapsSignatureToolStripMenuItem.Checked = FileConfig.UseVeriMaps
     End Sub
 
     ''' <summary>
@@ -708,6 +742,7 @@ Partial Public Class Main
         SetCurTileTool(Nothing, False)
         UpdateTitleBar()
         UpdateSelTiles()
+        ShowVeriMaps()
         ' The picture over the viewer stands in for a level while no project is open
         PictAuthor.Visible = False
     End Sub
@@ -723,7 +758,7 @@ Partial Public Class Main
 
     ''' <summary>
     ''' Loads the project's tile pictures into Graphics: from EGAGRAPH, or from the episode's default bitmaps when the
-    ''' project names no EGAGRAPH
+    ''' project names no EGAGRAPH; with the project's colour mappings, and its own infoplane icons where it has them
     ''' </summary>
     Private Shared Sub LoadGraphics(ByVal Config As AbiatharFileConfig)
         Dim Files As AbiatharFileConfig.GraphFileConfig = Config.GraphicsFiles
@@ -738,7 +773,8 @@ Partial Public Class Main
             Tiles = New EgaGraphics With {.EgaSettings = Chunks, .EgaResources = GalaxyGraphics.FromFiles(InProject(Files.EgaGraph), InProject(Files.EgaHead), InProject(Files.EgaDict), Chunks)}
         End If
         Graphics = New AbiatharGraphics With {.MainGraphics = Tiles}
-        Graphics.SetPalette(Nothing)
+        Graphics.SetPalette(Config.ColorMappings)
+        If Config.InfoplaneBitmap <> "" Then Graphics.InfoplaneBmp = New Bitmap(IO.Path.Combine(OpenedLocation, Config.InfoplaneBitmap))
     End Sub
 
     ''' <summary>
@@ -825,6 +861,7 @@ Partial Public Class Main
         UpdateLevelLabel()
         Text = "Abiathar"
         PictAuthor.Visible = True
+        LabelVeriMaps.Visible = False
         UpdateSelTiles()
         Repaint(True, False, False)
         Return True
@@ -835,22 +872,14 @@ Partial Public Class Main
     ''' </summary>
     Public Function SetupAudio() As Boolean
         If AbiatharFile Is Nothing Then Return False
+        If FileConfig.AudioSettings Is Nothing Then
+            MsgBox("This project's episode has no sounds to edit.", MsgBoxStyle.Exclamation)
+            Return False
+        End If
         If FileConfig.AudioFiles IsNot Nothing Then Return True
-        Dim Ask = Function(Title As String) As String
-                      Using Dialog = CreateFileDialog(False)
-                          Dialog.Title = Title
-                          Dialog.InitialDirectory = OpenedLocation
-                          Dialog.Filter = "All files|*.*"
-                          Return If(Dialog.ShowDialog(Me) = DialogResult.OK, Dialog.FileName, "")
-                      End Using
-                  End Function
-        Dim Audio As String = Ask("Choose the AUDIO file"), AudioHed As String = "", AudioDct As String = ""
-        If Audio <> "" Then AudioHed = Ask("Choose the AUDIOHED file")
-        If AudioHed <> "" Then AudioDct = Ask("Choose the AUDIODCT file")
-        If AudioDct = "" Then Return False
-        FileConfig.AudioFiles = New AbiatharFileConfig.AudioFilesConfig With {.Audio = Audio, .AudioHed = AudioHed, .AudioDct = AudioDct}
-        ChangesMade = True
-        Return True
+        FileConfig.AudioFiles = AskAudioFiles()
+        ChangesMade = ChangesMade Or FileConfig.AudioFiles IsNot Nothing
+        Return FileConfig.AudioFiles IsNot Nothing
     End Function
 
     ''' <summary>

@@ -365,14 +365,10 @@ Partial Public Class Main
     Private Sub ReloadToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ReloadToolStripMenuItem.Click
         If AbiatharFile Is Nothing Then Return
         Try
-            Dim Old As AbiatharGraphics = Graphics
-            LoadGraphics(FileConfig)
-            Old.Dispose()
+            ReloadGraphics()
         Catch Ex As Exception
             MsgBox("The graphics could not be loaded again: " & Ex.Message, MsgBoxStyle.Critical)
         End Try
-        TileCache = Nothing
-        Repaint(True, True, True)
     End Sub
 
     ''' <summary>
