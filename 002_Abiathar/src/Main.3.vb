@@ -80,8 +80,10 @@ Partial Public Class Main
         ' The dialog edits a copy, so Cancel leaves GeneralConfig untouched.
         Settings.Config = GeneralConfig.Duplicate
         If Settings.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+            Dim Previous As AbiatharCoreConfig = GeneralConfig
             GeneralConfig = Settings.Config
             GeneralConfig.Save("editor.aconf")
+            ApplyConfig(Previous)
         End If
     End Sub
 

@@ -103,37 +103,6 @@ Partial Public Class Main
         SetCurTool(Nothing, False)
         SetCurTileTool(Nothing, False)
 
-        With GeneralConfig.DefaultView
-            ToolsNoPersist = .AutoToolCancel
-            DisableUndo = .HighSpeedMode
-            PixelsPerTile = .Zoom
-            ShowGrid = .ShowGrid
-            RenderLinks = .ShowLinks
-            ShowTileinfo = .ShowTileProps
-            SinglePlane = .LoneEditing
-            CombineInfoplane = .AssimilateInfoplane
-            AutoToolCancelToolStripMenuItem.Checked = .AutoToolCancel
-            HighSpeedModeToolStripMenuItem.Checked = .HighSpeedMode
-            GridToolStripMenuItem.Checked = .ShowGrid
-            LinksToolStripMenuItem.Checked = .ShowLinks
-            TilePropertiesToolStripMenuItem.Checked = .ShowTileProps
-            LoneEditingToolStripMenuItem.Checked = .LoneEditing
-            AssimilateInfoplaneToolStripMenuItem.Checked = .AssimilateInfoplane
-            ContextualToolStripMenuItem.Checked = .ContextualHelp
-            PanelContextHelp.Visible = .ContextualHelp
-        End With
-        HighlightCurTile = GeneralConfig.ShowAdvancedMenuOptions.HighlightCurrentTile
-        CurrentTileToolStripMenuItem.Checked = HighlightCurTile
-        For Each PlaneName In {LabelBackground, LabelForeground, LabelInfoplane}
-            PlaneName.Visible = GeneralConfig.ShowPlaneNameLabels
-        Next
-        With GeneralConfig.ShowAdvancedMenuOptions
-            CurrentTileToolStripMenuItem.Visible = .HighlightCurrentTile
-            HideLockedToolStripMenuItem.Visible = .DowngradeLocked
-            CrashNowToolStripMenuItem.Visible = .DebugCrash
-            CacheAllToolStripMenuItem.Visible = .CacheAll
-            HaveBetaKeyToolStripMenuItem.Visible = .BetaTester
-        End With
         LabelVersion.Text = Versioning.CurrentVersionName
         OSToolStripMenuItem.Visible = IsPEOS
 
@@ -143,8 +112,17 @@ Partial Public Class Main
         AddHandler FindToolCheckBox.CheckedChanged, Sub() EnableFindPulse()
         FindToolStatusItem = New ToolStripControlHost(FindToolCheckBox) With {.Visible = False}
         StatusStrip.Items.AddRange({FindToolSeparators(0), FindToolStatusItem, FindToolSeparators(1)})
-        ZoomLabel = New ToolStripStatusLabel(PixelsPerTile & " px/tile")
+        ZoomLabel = New ToolStripStatusLabel()
         StatusStrip.Items.Insert(StatusStrip.Items.IndexOf(LabelLevelName) + 1, ZoomLabel)
+        HighlightCurTile = GeneralConfig.ShowAdvancedMenuOptions.HighlightCurrentTile
+        ApplyConfig(Nothing)
+
+        ' The Extensions menu: each loaded extension, which tells about itself
+        ExtensionsToolStripMenuItem.Visible = True
+        For Each Extension In LoadedExtensions
+            Dim Shown As IAbiatharExtension = Extension
+            ExtensionsToolStripMenuItem.DropDownItems.Add(Extension.Metadata.Name, Nothing, Sub() ShowAbout(Shown.Metadata))
+        Next
 
         For Plane As Byte = 0 To 2
             SetPlaneState(Plane, PlaneState.Active)
@@ -160,7 +138,8 @@ Partial Public Class Main
     ''' On the first run (no editor.aconf yet): the setup, then the welcome, whose OK starts the tour
     ''' </summary>
     Private Sub Main_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
-        If IsPEOS Then PeosDrive.Show(Me)
+        ' The editor's own OS works on the drive chosen here
+        If IsPEOS AndAlso PeosDrive.ShowDialog(Me) = DialogResult.OK Then StartPath = PeosDrive.ChosenLetter & ":\"
         If Not IO.File.Exists("editor.aconf") Then
             Oobe.GeneralConfig = GeneralConfig
             Oobe.ShowDialog(Me)
@@ -1045,6 +1024,7 @@ Partial Public Class Main
             Case Keys.S : Item = SaveToolStripMenuItem
             Case Keys.Control Or Keys.X : Item = CloseToolStripMenuItem
             Case Keys.F12 : Item = ConfigurationToolStripMenuItem
+            Case Keys.Shift Or Keys.OemQuestion : Item = ContextualToolStripMenuItem
             Case Keys.Z : Item = UndoToolStripMenuItem
             Case Keys.Shift Or Keys.Z : Item = RedoToolStripMenuItem
             Case Keys.Control Or Keys.Alt Or Keys.Up : Item = ClipboardsToolStripMenuItem

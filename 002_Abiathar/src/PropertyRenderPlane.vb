@@ -38,6 +38,13 @@ Public Class PropertyRenderPlane
     End Sub
 
     ''' <summary>
+    ''' Drops every property overlay, as when their colours change
+    ''' </summary>
+    Public Shared Sub ClearCacheOverlays()
+        Overlays.Clear()
+    End Sub
+
+    ''' <summary>
     ''' Extended tile info (AbiatharCoreConfig.ExtendedTileinfo) adds each tile's number, in hex digits
     ''' </summary>
     Public Shared ReadOnly Property NeedsPerTileOverlay As Boolean

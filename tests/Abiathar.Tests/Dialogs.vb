@@ -1,4 +1,5 @@
 Imports System.Windows.Forms
+Imports Abiathar
 
 ''' <summary>
 ''' Answers the modal windows an action opens, one reply each in the order they appear, as a user would: a file dialog
@@ -37,7 +38,8 @@ Friend Module Dialogs
         Dim Answered As New List(Of Form), Seen As Form = Nothing
         Dim Answerer As New Timer With {.Interval = 100}
         AddHandler Answerer.Tick, Sub()
-                                      Dim Dialog = Application.OpenForms.OfType(Of Form)().LastOrDefault(Function(f) f.Modal AndAlso f.Visible)
+                                      ' Wait windows close themselves when their work is done
+                                      Dim Dialog = Application.OpenForms.OfType(Of Form)().LastOrDefault(Function(f) f.Modal AndAlso f.Visible AndAlso Not TypeOf f Is Wait)
                                       ' A window is answered once it has stayed on top for a tick, after what its showing opens
                                       Dim Settled As Boolean = Dialog Is Seen
                                       Seen = Dialog
