@@ -895,13 +895,13 @@ Partial Public Class Main
 
 #Region "File menu"
     ''' <summary>
-    ''' The project file to open, or to save a new project as; "" when the user cancels
+    ''' A file to open (it must exist) or to save, from the file dialog; "" when the user cancels
     ''' </summary>
-    Private Function AskProjectFile(ByVal IsSave As Boolean, ByVal Folder As String) As String
+    Private Function AskFile(ByVal IsSave As Boolean, ByVal Title As String, ByVal Filter As String, ByVal Folder As String) As String
         Using Dialog = CreateFileDialog(IsSave)
-            Dialog.Title = If(IsSave, "Save the new project as", "Open a project")
-            Dialog.Filter = "Abiathar projects|*.adeps"
-            Dialog.DefaultExt = "adeps"
+            Dialog.Title = Title
+            Dialog.Filter = Filter
+            Dialog.DefaultExt = Filter.Split("|"c)(1).TrimStart("*"c, "."c)
             Dialog.CheckFileExists = Not IsSave
             Dialog.InitialDirectory = Folder
             Return If(Dialog.ShowDialog(Me) = DialogResult.OK, Dialog.FileName, "")
@@ -911,12 +911,12 @@ Partial Public Class Main
     Private Sub GatherToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles GatherToolStripMenuItem.Click
         If DependencyGatherer.ShowDialog(Me) <> DialogResult.OK OrElse DependencyGatherer.DepsFile Is Nothing Then Return
         Dim Config As AbiatharFileConfig = DependencyGatherer.DepsFile
-        Dim FileName As String = AskProjectFile(True, Config.CreationInfo.Directory)
+        Dim FileName As String = AskFile(True, "Save the new project as", "Abiathar projects|*.adeps", Config.CreationInfo.Directory)
         If FileName <> "" Then CreateProject(Config, FileName)
     End Sub
 
     Private Sub OpenToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles OpenToolStripMenuItem.Click
-        Dim FileName As String = AskProjectFile(False, OpenedLocation)
+        Dim FileName As String = AskFile(False, "Open a project", "Abiathar projects|*.adeps", OpenedLocation)
         If FileName <> "" Then OpenProject(FileName)
     End Sub
 

@@ -111,13 +111,13 @@ Partial Public Class Main
 
     Private Sub ExportToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ExportToolStripMenuItem.Click
         If CurLevel Is Nothing Then Return
-        Dim FileName As String = AskLevelFile(True)
+        Dim FileName As String = AskFile(True, "Export the level", "Abiathar single-level files|*.aslev", OpenedLocation)
         If FileName <> "" Then ExportLevel(CurLevel, FileName)
     End Sub
 
     Private Sub ImportToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ImportToolStripMenuItem.Click
         If AbiatharFile Is Nothing Then Return
-        Dim FileName As String = AskLevelFile(False)
+        Dim FileName As String = AskFile(False, "Import a level", "Abiathar single-level files|*.aslev", OpenedLocation)
         If FileName = "" Then Return
         Dim Level As GalaxyLevel = ImportLevel(FileName)
         If Level Is Nothing Then
@@ -162,16 +162,5 @@ Partial Public Class Main
             Next
         Next
         Return Level
-    End Function
-
-    Private Function AskLevelFile(ByVal IsSave As Boolean) As String
-        Using Dialog = CreateFileDialog(IsSave)
-            Dialog.Title = If(IsSave, "Export the level", "Import a level")
-            Dialog.Filter = "Abiathar single-level files|*.aslev"
-            Dialog.DefaultExt = "aslev"
-            Dialog.CheckFileExists = Not IsSave
-            Dialog.InitialDirectory = OpenedLocation
-            Return If(Dialog.ShowDialog(Me) = DialogResult.OK, Dialog.FileName, "")
-        End Using
     End Function
 End Class

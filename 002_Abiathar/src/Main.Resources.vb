@@ -64,12 +64,8 @@ Partial Public Class Main
     End Sub
 
     Private Sub UnLZEXEToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles UnLZEXEToolStripMenuItem.Click
-        Using Dialog = CreateFileDialog(False)
-            Dialog.Title = "Un-LZ EXE"
-            Dialog.Filter = "DOS executables|*.exe|All files|*.*"
-            Dialog.CheckFileExists = True
-            If Dialog.ShowDialog(Me) = DialogResult.OK Then UnLzExe(Dialog.FileName)
-        End Using
+        Dim FileName As String = AskFile(False, "Un-LZ EXE", "DOS executables|*.exe|All files|*.*", OpenedLocation)
+        If FileName <> "" Then UnLzExe(FileName)
     End Sub
 
     ''' <summary>
@@ -183,14 +179,8 @@ Partial Public Class Main
                 Names(i) = IO.Path.Combine(OpenedLocation, Titles(i) & "." & If(FileConfig.PatchGenerator Is Nothing, "DAT", FileConfig.PatchGenerator.CKPatchExtension))
                 IO.File.WriteAllBytes(Names(i), DefaultData(FileConfig, Kinds(i)))
             Else
-                Using Dialog = CreateFileDialog(False)
-                    Dialog.Title = "Choose the " & Titles(i) & " file"
-                    Dialog.InitialDirectory = OpenedLocation
-                    Dialog.Filter = "All files|*.*"
-                    Dialog.CheckFileExists = True
-                    If Dialog.ShowDialog(Me) <> DialogResult.OK Then Return Nothing
-                    Names(i) = Dialog.FileName
-                End Using
+                Names(i) = AskFile(False, "Choose the " & Titles(i) & " file", "All files|*.*", OpenedLocation)
+                If Names(i) = "" Then Return Nothing
             End If
         Next
         Return New AbiatharFileConfig.AudioFilesConfig With {.Audio = Names(0), .AudioHed = Names(1), .AudioDct = Names(2), .ImfStart = FileConfig.AudioSettings.ImfStart}

@@ -336,16 +336,8 @@ Partial Public Class Main
     Private Sub ExportImageToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ExportImageToolStripMenuItem.Click
         If CurLevel Is Nothing Then Return
         Dim FileName As String = PictureFileName(CurLevelID)
-        If FileName = "" Then
-            Using Dialog = CreateFileDialog(True)
-                Dialog.Title = "Export Image"
-                Dialog.Filter = "PNG images|*.png|Bitmaps|*.bmp"
-                Dialog.DefaultExt = "png"
-                Dialog.InitialDirectory = OpenedLocation
-                If Dialog.ShowDialog(Me) <> DialogResult.OK Then Return
-                FileName = Dialog.FileName
-            End Using
-        End If
+        If FileName = "" Then FileName = AskFile(True, "Export Image", "PNG images|*.png|Bitmaps|*.bmp", OpenedLocation)
+        If FileName = "" Then Return
         SavePicture(LevelPicture(CurLevelID), FileName)
         If Not GeneralConfig.BitmapExporter.SuppressConfirm Then MsgBox("The level was exported to " & FileName & ".", MsgBoxStyle.Information)
     End Sub

@@ -23,29 +23,13 @@ Public Class LevelMenuTests
     ''' Reply
     ''' </summary>
     Private Shared Sub Answer(Item As ToolStripMenuItem, Fill As Action(Of NewLevel), Optional Reply As String = "Yes")
-        Dim Filled As Boolean = False
-        Dim Answerer As New Timer With {.Interval = 100}
-        AddHandler Answerer.Tick, Sub()
-                                      For Each Dialog In Application.OpenForms.OfType(Of Form)().Where(Function(f) f.Modal).ToList()
-                                          Dim Properties = TryCast(Dialog, NewLevel)
-                                          If Properties IsNot Nothing And Not Filled Then
-                                              Filled = True
-                                              Fill(Properties)
-                                              ' Clicked once the timer is free again, to answer the message box OK may show
-                                              Dialog.BeginInvoke(New Action(AddressOf Properties.ButtonOK.PerformClick))
-                                          ElseIf Properties IsNot Nothing Then
-                                              Dialog.Close()
-                                          Else
-                                              Dialog.Controls.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = Reply).PerformClick()
-                                          End If
-                                      Next
-                                  End Sub
-        Answerer.Start()
-        Try
-            Item.PerformClick()
-        Finally
-            Answerer.Stop()
-        End Try
+        Dim Replies As New List(Of Object)
+        If Fill IsNot Nothing Then Replies.Add(New Action(Of Form)(Sub(Dialog)
+                                                                       Fill(DirectCast(Dialog, NewLevel))
+                                                                       DirectCast(Dialog, NewLevel).ButtonOK.PerformClick()
+                                                                   End Sub))
+        Replies.Add(Reply)
+        Dialogs.Answer(AddressOf Item.PerformClick, Replies.ToArray())
     End Sub
 
     <Fact>

@@ -42,24 +42,6 @@ Public Class ProjectTests
         Assert.True(Editor.CreateProject(Gather(Folder, "Keen 4", False, False, 1), SampleProject))
     End Function
 
-    ''' <summary>
-    ''' Runs Action while every message box it shows is closed, which answers Cancel where there is one
-    ''' </summary>
-    Private Shared Sub CancelingMessages(Action As Action)
-        Dim Closer As New Timer With {.Interval = 100}
-        AddHandler Closer.Tick, Sub()
-                                    For Each Dialog In Application.OpenForms.OfType(Of Form)().Where(Function(f) f.Modal).ToList()
-                                        Dialog.Close()
-                                    Next
-                                End Sub
-        Closer.Start()
-        Try
-            Action()
-        Finally
-            Closer.Stop()
-        End Try
-    End Sub
-
     Private Shared Sub Finish(Editor As Main)
         Main.ChangesMade = False
         Editor.Close()
@@ -142,11 +124,11 @@ Public Class ProjectTests
         Try
             SampleProject(Editor, Path.Combine(Path.GetTempPath(), "abicls" & Guid.NewGuid().ToString("N")))
             Main.ChangesMade = True
-            CancelingMessages(Sub() Editor.CloseToolStripMenuItem.PerformClick())
+            ToolTests.WithDialogs(Sub() Editor.CloseToolStripMenuItem.PerformClick())
             Assert.NotNull(Main.AbiatharFile)
             Assert.NotNull(Main.CurLevel)
             Dim Closing As New FormClosingEventArgs(CloseReason.UserClosing, False)
-            CancelingMessages(Sub() GetType(Form).GetMethod("OnFormClosing", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Editor, {Closing}))
+            ToolTests.WithDialogs(Sub() GetType(Form).GetMethod("OnFormClosing", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Editor, {Closing}))
             Assert.True(Closing.Cancel)
         Finally
             Finish(Editor)
@@ -191,7 +173,7 @@ Public Class ProjectTests
             Editor.CloseWorkingSet(False)
             File.Delete(Path.Combine(Folder, "EGAHEAD.CK4"))
             Dim Opened As Boolean = True
-            CancelingMessages(Sub() Opened = Editor.OpenProject(Project))
+            ToolTests.WithDialogs(Sub() Opened = Editor.OpenProject(Project))
             Assert.False(Opened)
             Assert.Null(Main.AbiatharFile)
             Assert.Null(Main.Levels)
