@@ -272,7 +272,6 @@ Partial Public Class Main
     ''' </summary>
     Public Shared Sub UpdateToolInfo()
         With My.Forms.Main
-            Dim OnPalette As Boolean = ShowingTileset Or FocusTileset
             .LabelCurTool.Text = If(CurTool Is Nothing, "No tool", CurTool.Name) & " / " & If(CurTileTool Is Nothing, "No tileset tool", CurTileTool.Name)
             .LabelToolData.Text = If(OnPalette, TileToolData, LevelToolData)
             .LabelContextTool.Text = If(OnPalette, If(CurTileTool Is Nothing, "", CurTileTool.Name), If(CurTool Is Nothing, "", CurTool.Name))
@@ -601,7 +600,6 @@ Partial Public Class Main
         For Each Entry In Levels.Levels
             Maps.Levels.Add(Entry.Key, Entry.Value)
         Next
-        Dim InProject = Function(File As String) IO.Path.Combine(OpenedLocation, File)
         Maps.ToFiles(InProject(Config.MapFiles.GameMaps), InProject(Config.MapFiles.MapHead), Config.MapType, If(Config.MapFiles.MapDict Is Nothing, Nothing, InProject(Config.MapFiles.MapDict)))
         If Config.TileInfoLoader.UseTileinfo And Not Config.TileInfoLoader.InMemory And TileInfo IsNot Nothing Then
             If Config.TileInfoLoader.InMaphead Then
@@ -616,7 +614,8 @@ Partial Public Class Main
         If Config.UseVeriMaps AndAlso GeneralConfig.VeriMapsCertPath <> "" Then
             VeriMapsCert = New VeriMapsCertificate With {.Path = GeneralConfig.VeriMapsCertPath}
             Try
-                VeriMapsCert.Sign(LevelFiles(), LevelFiles()(0) & ".vmsig")
+                Dim Files As String() = LevelFiles()
+                VeriMapsCert.Sign(Files, Files(0) & ".vmsig")
             Catch Ex As Exception
                 MsgBox("The levels were saved, but not signed: " & Ex.Message, MsgBoxStyle.Exclamation)
             End Try
@@ -629,11 +628,18 @@ Partial Public Class Main
     End Sub
 
     ''' <summary>
+    ''' A file of the project's resource folder
+    ''' </summary>
+    Private Shared Function InProject(ByVal File As String) As String
+        Return IO.Path.Combine(OpenedLocation, File)
+    End Function
+
+    ''' <summary>
     ''' The level files: GAMEMAPS, MAPHEAD, and MAPDICT for Huffman maps
     ''' </summary>
     Private Shared Function LevelFiles() As String()
         Dim Files As AbiatharFileConfig.MapFileConfig = FileConfig.MapFiles
-        Return {Files.GameMaps, Files.MapHead, Files.MapDict}.Take(If(FileConfig.MapType = "Huffman", 3, 2)).Select(Function(f) IO.Path.Combine(OpenedLocation, f)).ToArray()
+        Return {Files.GameMaps, Files.MapHead, Files.MapDict}.Take(If(FileConfig.MapType = "Huffman", 3, 2)).Select(AddressOf InProject).ToArray()
     End Function
 
     ''' <summary>
@@ -642,7 +648,8 @@ Partial Public Class Main
     ''' </summary>
     Private Sub ShowVeriMaps()
         Dim Signer As String = ""
-        Dim Verdict As VeriMapsCertificate.Verdict = VeriMapsCertificate.Check(LevelFiles(), LevelFiles()(0) & ".vmsig", Signer)
+        Dim Files As String() = LevelFiles()
+        Dim Verdict As VeriMapsCertificate.Verdict = VeriMapsCertificate.Check(Files, Files(0) & ".vmsig", Signer)
         LabelVeriMaps.Visible = FileConfig.UseVeriMaps Or Verdict <> VeriMapsCertificate.Verdict.None
         LabelVeriMaps.Image = {My.Resources.VmNone, My.Resources.VmGood, My.Resources.VmSelfSigned, My.Resources.VmBad}(Verdict)
         LabelVeriMaps.Text = {"No VeriMaps signature", "Signed by " & Signer, "Self-signed by " & Signer, "The levels don't match their VeriMaps signature"}(Verdict)
@@ -702,7 +709,6 @@ Partial Public Class Main
         For Each Listed In Names
             If Not IsRelativeSubPath(Listed) Then Throw New IO.InvalidDataException(Listed & " is not a file in the project's folder.")
         Next
-        Dim InProject = Function(File As String) IO.Path.Combine(OpenedLocation, File)
         Levels = GalaxyLevelSet.FromFiles(InProject(Config.MapFiles.GameMaps), InProject(Config.MapFiles.MapHead), Config.MapType, If(Config.MapType = "Huffman", InProject(Config.MapFiles.MapDict), Nothing))
         TileInfo = New GalaxyTiles
         With Config.TileInfoLoader
@@ -748,12 +754,11 @@ Partial Public Class Main
                 .MaskedBmp = New Bitmap(New IO.MemoryStream(DefaultData(Config, DefaultFile.Head_MBMP)))}
         Else
             Dim Chunks As GalaxyGraphicsChunkSettings = DefaultResxLookup.ChunkSettings(Config)
-            Dim InProject = Function(File As String) IO.Path.Combine(OpenedLocation, File)
             Tiles = New EgaGraphics With {.EgaSettings = Chunks, .EgaResources = GalaxyGraphics.FromFiles(InProject(Files.EgaGraph), InProject(Files.EgaHead), InProject(Files.EgaDict), Chunks)}
         End If
         Graphics = New AbiatharGraphics With {.MainGraphics = Tiles}
         Graphics.SetPalette(Config.ColorMappings)
-        If Config.InfoplaneBitmap <> "" Then Graphics.InfoplaneBmp = New Bitmap(IO.Path.Combine(OpenedLocation, Config.InfoplaneBitmap))
+        If Config.InfoplaneBitmap <> "" Then Graphics.InfoplaneBmp = New Bitmap(InProject(Config.InfoplaneBitmap))
     End Sub
 
     ''' <summary>
@@ -827,7 +832,6 @@ Partial Public Class Main
         TileViewStates.Clear()
         TileCache = Nothing
         Levels = Nothing
-        CurLevelID = -1
         AbiatharFile = Nothing
         TileInfo = Nothing
         If Graphics IsNot Nothing Then Graphics.Dispose()
@@ -836,13 +840,11 @@ Partial Public Class Main
         UndoStack.Clear()
         RedoStack.Clear()
         ChangesMade = False
-        UpdateLevelsList()
-        UpdateLevelLabel()
-        Text = "Abiathar"
+        UpdateTitleBar()
         PictAuthor.Visible = True
         LabelVeriMaps.Visible = False
         UpdateSelTiles()
-        Repaint(True, False, False)
+        SetCurLevel(-1)
         Return True
     End Function
 
@@ -991,9 +993,6 @@ Partial Public Class Main
 
 #Region "Keys"
     ''' <summary>
-    ''' The keys the menus show (their items have no shortcut keys of their own) click the items
-    ''' </summary>
-    ''' <summary>
     ''' The active window takes the keyboard itself when none of its controls has it (as after a dialog closes), so the
     ''' keys keep reaching Main_KeyDown
     ''' </summary>
@@ -1005,15 +1004,17 @@ Partial Public Class Main
         RemoveHandler Application.Idle, AddressOf KeepKeyboard
     End Sub
 
+    ''' <summary>
+    ''' The keys the menus show (their items have no shortcut keys of their own) click the items
+    ''' </summary>
     Private Sub Main_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
-        Dim OnPalette As Boolean = ShowingTileset Or (HasDetachedTileset And FocusTileset)
         ' The current tool of the pane in use may take the key first
         If AbiatharFile IsNot Nothing AndAlso If(OnPalette, CurTileTool IsNot Nothing AndAlso CurTileTool.HandlesKeyPress AndAlso CurTileTool.KeyPress(e.KeyCode, e.Control, e.Alt, e.Shift, WireupStateWrapper),
                                                  CurTool IsNot Nothing AndAlso CurTool.HandlesKeyPress AndAlso CurTool.KeyPress(e.KeyCode, e.Control, e.Alt, e.Shift, WireupStateWrapper)) Then
             e.Handled = True
             Return
         End If
-        If ToolKey(e, OnPalette) Then
+        If ToolKey(e) Then
             e.Handled = True
             Return
         End If

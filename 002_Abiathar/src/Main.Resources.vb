@@ -26,7 +26,7 @@ Partial Public Class Main
     ''' </summary>
     Public Function WritePatches() As String
         Dim Config As AbiatharFileConfig = FileConfig
-        Dim FileName As String = IO.Path.Combine(OpenedLocation, IO.Path.GetFileNameWithoutExtension(AbiatharPath) & ".pat")
+        Dim FileName As String = InProject(IO.Path.GetFileNameWithoutExtension(AbiatharPath) & ".pat")
         Dim Unmanaged As New List(Of String)
         If IO.File.Exists(FileName) Then
             Dim Old As String() = IO.File.ReadAllLines(FileName)
@@ -49,7 +49,7 @@ Partial Public Class Main
         Lines.AddRange(Unmanaged)
         Lines.Add("%end")
         IO.File.WriteAllLines(FileName, Lines)
-        If Config.EmitPlayBat Then IO.File.WriteAllLines(IO.Path.Combine(OpenedLocation, "PLAY.BAT"), {Config.PatchGenerator.CKPatchExtension & "PATCH " & IO.Path.GetFileName(FileName)})
+        If Config.EmitPlayBat Then IO.File.WriteAllLines(InProject("PLAY.BAT"), {Config.PatchGenerator.CKPatchExtension & "PATCH " & IO.Path.GetFileName(FileName)})
         Return FileName
     End Function
 #End Region
@@ -87,11 +87,17 @@ Partial Public Class Main
 
 #Region "Graphics"
     ''' <summary>
-    ''' Loads the project's graphics again with its infoplane icons and colour mappings, and draws everything anew
+    ''' Loads the project's graphics again with its infoplane icons and colour mappings, and draws everything anew; graphics
+    ''' that can't be loaded get a message
     ''' </summary>
     Private Sub ReloadGraphics()
         Dim Old As AbiatharGraphics = Graphics
-        LoadGraphics(FileConfig)
+        Try
+            LoadGraphics(FileConfig)
+        Catch Ex As Exception
+            MsgBox("The graphics could not be loaded: " & Ex.Message, MsgBoxStyle.Critical)
+            Return
+        End Try
         If Old IsNot Nothing Then Old.Dispose()
         TileCache = Nothing
         ' The palettes' sizes depend on whether the infoplane has icons of its own
@@ -114,11 +120,7 @@ Partial Public Class Main
             FileConfig.InfoplaneBitmap = If(.OptOverride.Checked, .TextBitmap.Text, "")
         End With
         ChangesMade = True
-        Try
-            ReloadGraphics()
-        Catch Ex As Exception
-            MsgBox("The graphics could not be loaded: " & Ex.Message, MsgBoxStyle.Critical)
-        End Try
+        ReloadGraphics()
     End Sub
 
     ''' <summary>
@@ -176,7 +178,7 @@ Partial Public Class Main
         Dim Titles As String() = {"AUDIO", "AUDIOHED", "AUDIODCT"}
         For i = 0 To 2
             If Choice = MsgBoxResult.Yes Then
-                Names(i) = IO.Path.Combine(OpenedLocation, Titles(i) & "." & If(FileConfig.PatchGenerator Is Nothing, "DAT", FileConfig.PatchGenerator.CKPatchExtension))
+                Names(i) = InProject(Titles(i) & "." & If(FileConfig.PatchGenerator Is Nothing, "DAT", FileConfig.PatchGenerator.CKPatchExtension))
                 IO.File.WriteAllBytes(Names(i), DefaultData(FileConfig, Kinds(i)))
             Else
                 Names(i) = AskFile(False, "Choose the " & Titles(i) & " file", "All files|*.*", OpenedLocation)

@@ -23,6 +23,16 @@ Partial Public Class Main
     End Property
 
     ''' <summary>
+    ''' Whether the keys, the zoom and the tools' texts are the palette's: it is shown, or the mouse was last over it
+    ''' beside the level
+    ''' </summary>
+    Public Shared ReadOnly Property OnPalette As Boolean
+        Get
+            Return ShowingTileset Or (HasDetachedTileset And FocusTileset)
+        End Get
+    End Property
+
+    ''' <summary>
     ''' The level tile under a point of the level's viewer, Nothing outside the level
     ''' </summary>
     Public Shared Function LevelTileAt(ByVal At As Point) As Point?
@@ -225,11 +235,10 @@ Partial Public Class Main
     ''' The next zoom step in or out from ZoomLevels, for the level or, when it is shown or has the focus, the palette
     ''' </summary>
     Private Sub Zoom(ByVal Steps As Integer)
-        Dim Palette As Boolean = ShowingTileset Or (HasDetachedTileset And FocusTileset)
-        Dim Current As Integer = If(Palette, TlsPixelsPerTile, PixelsPerTile)
+        Dim Current As Integer = If(OnPalette, TlsPixelsPerTile, PixelsPerTile)
         Dim At As Integer = Array.FindLastIndex(ZoomLevels, Function(z) z <= Current)
         Dim Chosen As Integer = ZoomLevels(Math.Max(0, Math.Min(ZoomLevels.Length - 1, At + Steps)))
-        If Palette Then TlsPixelsPerTile = Chosen Else PixelsPerTile = Chosen
+        If OnPalette Then TlsPixelsPerTile = Chosen Else PixelsPerTile = Chosen
         ZoomLabel.Text = PixelsPerTile & " px/tile"
         LockViewWindow()
         LockTileViewWindow(False)
@@ -252,7 +261,6 @@ Partial Public Class Main
     Private Function ViewKey(ByVal e As KeyEventArgs) As Boolean
         If AbiatharFile Is Nothing Then Return False
         Dim Jump As Integer = Math.Max(1, CInt(GeneralConfig.ArrowScrollMul)) * If(e.Control, 5, 1) * If(e.Shift, 3, 1)
-        Dim OnPalette As Boolean = ShowingTileset Or (HasDetachedTileset And FocusTileset)
         Select Case e.KeyCode
             Case Keys.Left, Keys.Right
                 If Not OnPalette Then ScrollLevel(If(e.KeyCode = Keys.Left, -Jump, Jump), 0)
@@ -355,12 +363,7 @@ Partial Public Class Main
     End Sub
 
     Private Sub ReloadToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ReloadToolStripMenuItem.Click
-        If AbiatharFile Is Nothing Then Return
-        Try
-            ReloadGraphics()
-        Catch Ex As Exception
-            MsgBox("The graphics could not be loaded again: " & Ex.Message, MsgBoxStyle.Critical)
-        End Try
+        If AbiatharFile IsNot Nothing Then ReloadGraphics()
     End Sub
 
     ''' <summary>
@@ -442,7 +445,7 @@ Partial Public Class Main
     ''' A tool's key (with its modifiers) chooses it for the pane in use; the current tool's key again, or Esc, goes back
     ''' to the default tool. True when the key was one of them.
     ''' </summary>
-    Private Shared Function ToolKey(ByVal e As KeyEventArgs, ByVal OnPalette As Boolean) As Boolean
+    Private Shared Function ToolKey(ByVal e As KeyEventArgs) As Boolean
         Dim Matches = Function(Key As ToolShortcutKeys) Key IsNot Nothing AndAlso Key.KeyCode = e.KeyCode AndAlso Key.Control = e.Control AndAlso Key.Alt = e.Alt AndAlso Key.Shift = e.Shift
         If OnPalette Then
             Dim Tool As IAbiatharTilesetTool = LoadedTileTools.FirstOrDefault(Function(t) Matches(t.ShortcutKey))
