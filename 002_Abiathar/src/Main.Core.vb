@@ -188,8 +188,7 @@ Partial Public Class Main
         Dim Bays As PictureBox() = {My.Forms.Main.TileBackground, My.Forms.Main.TileForeground, My.Forms.Main.TileInfoplane}
         Dim Labels As Label() = {My.Forms.Main.LabelTileBackground, My.Forms.Main.LabelTileForeground, My.Forms.Main.LabelTileInfoplane}
         For Plane As Byte = 0 To 2
-            Bays(Plane).Image = GetCachedTile(Plane, SelTile(Plane))
-            Bays(Plane).SizeMode = PictureBoxSizeMode.Zoom
+            Bays(Plane).Invalidate()
             Labels(Plane).Text = HexNum(SelTile(Plane), 4, GeneralConfig.UseHexadecimalDisplay.SelectedTile)
         Next
     End Sub
@@ -993,11 +992,11 @@ Partial Public Class Main
 
 #Region "Keys"
     ''' <summary>
-    ''' The active window takes the keyboard itself when none of its controls has it (as after a dialog closes), so the
-    ''' keys keep reaching Main_KeyDown
+    ''' The active window takes the keyboard itself when no window of the editor has it (as after a dialog closes), so
+    ''' the keys keep reaching Main_KeyDown
     ''' </summary>
     Private Sub KeepKeyboard(sender As Object, e As EventArgs)
-        If ActiveForm Is Me AndAlso Not ContainsFocus Then Focus()
+        If ActiveForm Is Me AndAlso Not Application.OpenForms.Cast(Of Form)().Any(Function(f) f.ContainsFocus) Then Focus()
     End Sub
 
     Private Sub Main_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed

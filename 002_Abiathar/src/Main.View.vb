@@ -77,23 +77,23 @@ Partial Public Class Main
         Dim Left As Boolean = (Buttons And MouseButtons.Left) <> 0, Right As Boolean = (Buttons And MouseButtons.Right) <> 0
         If Not (Left Or Right) Then HeldOn(Pane) = Nothing
         If Tile Is Nothing Then Return
-        If (Left Or Right) And HeldOn(Pane) Is Nothing Then
-            HeldOn(Pane) = Tile
-            DragLast(Pane) = Tile.Value
-            Dragged(Pane) = False
-        End If
-        Dim Mode As ClickDragTranslationMode = If(Pane = 0, DragClickMode, DragClickTileMode)
+        If (Left Or Right) And HeldOn(Pane) Is Nothing Then PointerDown(Pane, Tile)
         If HeldOn(Pane).HasValue AndAlso Tile.Value <> DragLast(Pane) AndAlso WireupStateWrapper.UiProcessingState.DragTranslationActive(Pane = 1) Then
-            If Not Dragged(Pane) Then ToolClick(Pane, HeldOn(Pane).Value, Right, True)
+            ' The drag is at this tile before the tool hears of it: a tool that sends the mouse again (RefreshMouse)
+            ' must not be clicked twice
+            Dim From As Point = DragLast(Pane), First As Boolean = Not Dragged(Pane)
+            DragLast(Pane) = Tile.Value
             Dragged(Pane) = True
+            If First Then ToolClick(Pane, HeldOn(Pane).Value, Right, True)
+            ' The mode the tool is in once it has the drag's first click
+            Dim Mode As ClickDragTranslationMode = If(Pane = 0, DragClickMode, DragClickTileMode)
             If Mode = ClickDragTranslationMode.InLevelClick Or Mode = ClickDragTranslationMode.NoDrag Then
                 ' Every tile on the way is clicked, also when the mouse skipped some
-                Dim Steps As Integer = Math.Max(Math.Abs(Tile.Value.X - DragLast(Pane).X), Math.Abs(Tile.Value.Y - DragLast(Pane).Y))
+                Dim Steps As Integer = Math.Max(Math.Abs(Tile.Value.X - From.X), Math.Abs(Tile.Value.Y - From.Y))
                 For i = 1 To Steps
-                    ToolClick(Pane, New Point(DragLast(Pane).X + (Tile.Value.X - DragLast(Pane).X) * i \ Steps, DragLast(Pane).Y + (Tile.Value.Y - DragLast(Pane).Y) * i \ Steps), Right, True)
+                    ToolClick(Pane, New Point(From.X + (Tile.Value.X - From.X) * i \ Steps, From.Y + (Tile.Value.Y - From.Y) * i \ Steps), Right, True)
                 Next
             End If
-            DragLast(Pane) = Tile.Value
         End If
         If Pane = 0 Then
             If CurTool IsNot Nothing AndAlso CurTool.HandlesInLevelMouseMove Then CurTool.InLevelMouseMove(Tile.Value.X, Tile.Value.Y, Left, Right, WireupStateWrapper)
@@ -103,10 +103,18 @@ Partial Public Class Main
     End Sub
 
     ''' <summary>
-    ''' A button released over a pane is the tool's click there
+    ''' A button pressed over a pane: a drag starts at that tile
     ''' </summary>
-    Private Shared Sub PointerUp(ByVal Pane As Integer, ByVal Tile As Point?, ByVal Button As MouseButtons)
-        HeldOn(Pane) = Nothing
+    Private Shared Sub PointerDown(ByVal Pane As Integer, ByVal Tile As Point?)
+        HeldOn(Pane) = Tile
+        If Tile.HasValue Then DragLast(Pane) = Tile.Value
+        Dragged(Pane) = False
+    End Sub
+
+    ''' <summary>
+    ''' A click (pressed and released over the pane) is the tool's click at the tile it was released on
+    ''' </summary>
+    Private Shared Sub PointerClick(ByVal Pane As Integer, ByVal Tile As Point?, ByVal Button As MouseButtons)
         If Tile.HasValue And (Button = MouseButtons.Left Or Button = MouseButtons.Right) Then ToolClick(Pane, Tile.Value, Button = MouseButtons.Right, False)
     End Sub
 
@@ -139,14 +147,25 @@ Partial Public Class Main
         Repaint(True, False, False)
     End Sub
 
-    Private Sub LevelViewer_MouseUp(sender As Object, e As MouseEventArgs) Handles StdViewer.MouseUp, PanelLevelView.MouseUp
+    Private Sub Viewer_MouseDown(sender As Object, e As MouseEventArgs) Handles StdViewer.MouseDown, PanelLevelView.MouseDown, PanelTiles.MouseDown
+        If e.Button <> MouseButtons.Left And e.Button <> MouseButtons.Right Then Return
+        If sender Is PanelTiles Or (sender Is StdViewer And ShowingTileset) Then PointerDown(1, PaletteTileAt(e.Location)) Else PointerDown(0, LevelTileAt(e.Location))
+    End Sub
+
+    Private Sub LevelViewer_Click(sender As Object, e As EventArgs) Handles StdViewer.Click, PanelLevelView.Click
+        Dim Mouse As MouseEventArgs = CType(e, MouseEventArgs)
         If sender Is StdViewer And ShowingTileset Then
-            TilePaletteClick(sender, e, 0)
-        ElseIf e.Button = MouseButtons.Middle Then
-            MiddleDragging = Nothing
+            TilePaletteClick(sender, Mouse, 0)
         Else
-            PointerUp(0, LevelTileAt(e.Location), e.Button)
+            PointerClick(0, LevelTileAt(Mouse.Location), Mouse.Button)
         End If
+    End Sub
+
+    ''' <summary>
+    ''' A release ends the drag, or the middle-button pan
+    ''' </summary>
+    Private Sub Viewer_MouseUp(sender As Object, e As MouseEventArgs) Handles StdViewer.MouseUp, PanelLevelView.MouseUp, PanelTiles.MouseUp
+        If e.Button = MouseButtons.Middle Then MiddleDragging = Nothing Else Array.Clear(HeldOn, 0, HeldOn.Length)
     End Sub
 
     Private Sub Viewer_MouseLeave(sender As Object, e As EventArgs) Handles StdViewer.MouseLeave, PanelLevelView.MouseLeave, PanelTiles.MouseLeave
@@ -160,7 +179,7 @@ Partial Public Class Main
         TilePaletteMouseOver(sender, e, 1)
     End Sub
 
-    Private Sub PanelTiles_MouseUp(sender As Object, e As MouseEventArgs) Handles PanelTiles.MouseUp
+    Private Sub PanelTiles_MouseClick(sender As Object, e As MouseEventArgs) Handles PanelTiles.MouseClick
         TilePaletteClick(sender, e, 1)
     End Sub
 
@@ -169,7 +188,7 @@ Partial Public Class Main
     ''' </summary>
     Public Shared Sub TilePaletteClick(ByVal Sender As Object, ByVal E As MouseEventArgs, ByVal Pane As Integer)
         If AbiatharFile Is Nothing Then Return
-        PointerUp(1, PaletteTileAt(E.Location), E.Button)
+        PointerClick(1, PaletteTileAt(E.Location), E.Button)
         Repaint(True, False, False)
     End Sub
 
@@ -522,6 +541,16 @@ Partial Public Class Main
 
     Private Sub DetachToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DetachToolStripMenuItem.Click
         SetDetachedTileset(Not HasDetachedTileset)
+    End Sub
+
+    ''' <summary>
+    ''' A tile bay shows its plane's selected tile, scaled as the viewers scale tiles
+    ''' </summary>
+    Private Sub TileBay_Paint(sender As Object, e As PaintEventArgs) Handles TileBackground.Paint, TileForeground.Paint, TileInfoplane.Paint
+        Dim Plane As Byte = CByte(Array.IndexOf({TileBackground, TileForeground, TileInfoplane}, sender))
+        e.Graphics.InterpolationMode = Drawing2D.InterpolationMode.NearestNeighbor
+        e.Graphics.PixelOffsetMode = Drawing2D.PixelOffsetMode.Half
+        e.Graphics.DrawImage(GetCachedTile(Plane, SelTile(Plane)), CType(sender, PictureBox).ClientRectangle)
     End Sub
 
     ''' <summary>

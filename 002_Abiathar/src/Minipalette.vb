@@ -121,6 +121,7 @@ Public Class MiniPalette
     End Sub
 
     Private Sub MiniPalette_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.LostFocus
-        Me.Close()
+        ' A close already under way takes the focus too
+        If Not Disposing Then Me.Close()
     End Sub
 End Class

@@ -70,7 +70,7 @@ Public Class ViewTests
             Press(Editor, Keys.Right)
             Assert.Equal(-1, CInt(Main.LevelViewStates(0).OffsetX))
             Main.SelTile(0) = 5 : Main.SelTile(1) = 6 : Main.SelTile(2) = 7
-            Raise(Editor.StdViewer, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 2 * 24 + 5, 24 + 20, 0))
+            Raise(Editor.StdViewer, "OnClick", New MouseEventArgs(MouseButtons.Left, 1, 2 * 24 + 5, 24 + 20, 0))
             Assert.Equal({5, 6, 7}, Enumerable.Range(0, 3).Select(Function(p) CInt(Main.CurLevel.Data(3, 1, p))).ToArray())
             Assert.Equal(CInt(SampleGame.LevelTile(0, 2, 1, 0)), CInt(Main.CurLevel.Data(2, 1, 0)))
             ' A drag from the first to the third column of row 2 places a tile in each, even the one the mouse skipped
@@ -78,6 +78,60 @@ Public Class ViewTests
             Raise(Editor.StdViewer, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 2 * 24 + 3, 2 * 24 + 3, 0))
             Assert.Equal({CInt(SampleGame.LevelTile(0, 0, 2, 0)), 5, 5, 5}, Enumerable.Range(0, 4).Select(Function(x) CInt(Main.CurLevel.Data(x, 2, 0))).ToArray())
             Assert.True(Editor.LabelCoords.Visible)
+        Finally
+            Finish(Editor)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DraggedAreasReachTheToolsAsTheirTwoCorners()
+        Dim Editor = OpenSample()
+        Try
+            ' Pressed on one tile, moved to another and released there, as the window system sends it
+            Dim Drag = Sub(Button As MouseButtons, FromX As Integer, FromY As Integer, ToX As Integer, ToY As Integer)
+                           Dim At = Function(X As Integer, Y As Integer) New MouseEventArgs(Button, 1, X * Main.PixelsPerTile + 3, Y * Main.PixelsPerTile + 3, 0)
+                           Raise(Editor.StdViewer, "OnMouseDown", At(FromX, FromY))
+                           Raise(Editor.StdViewer, "OnMouseMove", At(ToX, ToY))
+                           Raise(Editor.StdViewer, "OnClick", At(ToX, ToY))
+                           Raise(Editor.StdViewer, "OnMouseUp", At(ToX, ToY))
+                       End Sub
+            Press(Editor, Keys.C)
+            Drag(MouseButtons.Left, 1, 0, 3, 1)
+            Assert.IsType(Of PasteTool)(Main.CurTool)
+            Assert.Equal({3, 2}, {Main.WireupStateWrapper.Clipboard(0).GetLength(0), Main.WireupStateWrapper.Clipboard(0).GetLength(1)})
+            ' The Essential Manipulator's first corner ends its tile-by-tile drag, so the release is the other corner
+            Press(Editor, Keys.Escape)
+            Press(Editor, Keys.Home)
+            Drag(MouseButtons.Right, 0, 0, 2, 2)
+            Dim Block = Main.WireupStateWrapper.Clipboard(0)
+            Assert.Equal({3, 3}, {Block.GetLength(0), Block.GetLength(1)})
+            Assert.Equal(CInt(SampleGame.LevelTile(0, 2, 2, 0)), CInt(Block(2, 2)))
+        Finally
+            Finish(Editor)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MiniPaletteStoresAndRetrievesTheSelectedTileAndTheBayShowsIt()
+        Dim Editor = OpenSample()
+        Try
+            Dim Digit3 = Function(StoreFirst As Boolean) As Form
+                             Raise(Editor.TileBackground, "OnMouseClick", New MouseEventArgs(MouseButtons.Middle, 1, 1, 1, 0))
+                             Dim Palette As Form = Global.Abiathar.My.MyProject.Forms.MiniPalette
+                             If StoreFirst Then Raise(Palette, "OnKeyDown", New KeyEventArgs(Keys.Up))
+                             Raise(Palette, "OnKeyDown", New KeyEventArgs(Keys.D3))
+                             Return Palette
+                         End Function
+            Main.SelTile(0) = 5
+            Assert.False(Digit3(True).Visible)
+            Assert.Equal(5, CInt(Main.MiniPalettes(0, 3)))
+            Main.SelTile(0) = 9
+            Digit3(False)
+            Assert.Equal(5, CInt(Main.SelTile(0)))
+            Using Picture As New Bitmap(32, 32)
+                Editor.TileBackground.DrawToBitmap(Picture, New Rectangle(0, 0, 32, 32))
+                Assert.Equal(PaletteColor(SampleGame.TileColor(5, 1, 1)), Picture.GetPixel(2, 2).ToArgb())
+            End Using
         Finally
             Finish(Editor)
         End Try
