@@ -201,8 +201,9 @@ Partial Public Class Main
         End Property
 
         ''' <summary>
-        ''' Palette planes get the new selection first, then listeners are notified. A repaint
-        ''' happens only when a palette is visible.
+        ''' Palette planes get the new selection first, then listeners are notified, and the find
+        ''' highlight looks for the new tiles. A repaint happens only when a palette or the find
+        ''' highlight is visible.
         ''' </summary>
         Public Sub NotifySelTileChange(Plane As Byte) Implements Interop.IAbiatharState.NotifySelTileChange
             For Each TilesetVp In TileViewStates
@@ -211,7 +212,8 @@ Partial Public Class Main
                 Next
             Next
             Main.DoEventBus(New AbiatharSelTileChangeEvent(Me, Plane))
-            If HasDetachedTileset = True Or Main.ShowingTileset = True Then
+            If Main.ShowFindHighlight Then Main.RefreshFindPlane()
+            If HasDetachedTileset = True Or Main.ShowingTileset = True Or Main.ShowFindHighlight Then
                 Main.Repaint(True, False, False)
             End If
         End Sub

@@ -461,12 +461,12 @@ Partial Public Class Main
     End Sub
 
     ''' <summary>
-    ''' Draws one plane when it renders now: its picture scaled to PPT pixels per tile, or an ephemeral plane directly,
-    ''' at the offset (in tiles) when the plane considers it
+    ''' Draws one plane when it renders now: its picture scaled to PPT pixels per tile, at the offset (in tiles) when the
+    ''' plane considers it, or an ephemeral plane directly, handed the offset
     ''' </summary>
     Private Shared Sub DrawPlane(ByVal G As Graphics, ByVal Plane As IRenderPlane, ByVal PPT As Integer, ByVal OffsetX As Integer, ByVal OffsetY As Integer)
         If Not Plane.RenderNow Then Return
-        If Not Plane.ConsiderOffset Then OffsetX = 0 : OffsetY = 0
+        If Not Plane.ConsiderOffset And Not Plane.IsEphemeral Then OffsetX = 0 : OffsetY = 0
         G.InterpolationMode = Drawing2D.InterpolationMode.NearestNeighbor
         G.PixelOffsetMode = Drawing2D.PixelOffsetMode.Half
         If Plane.IsEphemeral Then

@@ -19,6 +19,9 @@ Partial Public Class Main
             .CheckOverwrite = Not FixedID
             .MaximumArea = MaximumLevelArea
             .TextName.Text = If(From Is Nothing, "", From.Name)
+            ' A level smaller than the dialog's least size (4 by 4) may keep its size
+            .NumWidth.Minimum = Math.Min(4, If(From Is Nothing, 4, From.Width))
+            .NumHeight.Minimum = Math.Min(4, If(From Is Nothing, 4, From.Height))
             If From IsNot Nothing Then
                 .TextSig.Text = From.Sig
                 .NumWidth.Value = From.Width

@@ -70,6 +70,19 @@ Public Class LevelMenuTests
     End Sub
 
     <Fact>
+    Public Sub PropertiesOpenOnALevelUnderTheDialogsLeastSize()
+        Try
+            Main.Levels.Levels(0) = New GalaxyLevel(4, 3)
+            Main.SetCurLevel(0)
+            Answer(Editor.PropertiesToolStripMenuItem, Sub(Dialog) Dialog.TextName.Text = "Small")
+            Assert.Equal("Small", Main.CurLevel.Name)
+            Assert.Equal({4, 3}, {CInt(Main.CurLevel.Width), CInt(Main.CurLevel.Height)})
+        Finally
+            Finish()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub PropertiesResizeKeepingTheTilesThatFitAndUndo()
         Try
             Answer(Editor.PropertiesToolStripMenuItem, Sub(Dialog)

@@ -138,6 +138,49 @@ Public Class ViewTests
     End Sub
 
     <Fact>
+    Public Sub FindHighlightFollowsTheSelectedTiles()
+        Dim Editor = OpenSample()
+        Try
+            Dim PickAndDraw = Function(X As Integer, Y As Integer) As Bitmap
+                                  Raise(Editor.StdViewer, "OnClick", New MouseEventArgs(MouseButtons.Right, 1, X * 32 + 5, Y * 32 + 5, 0))
+                                  Dim Picture As New Bitmap(64, 48)
+                                  Using G = Graphics.FromImage(Picture)
+                                      Main.RenderLevelInViewer(Nothing, G, Main.LevelViewStates(0), 16, False, False, Function(p) TypeOf p Is FindRenderPlane)
+                                  End Using
+                                  Return Picture
+                              End Function
+            Press(Editor, Keys.H)
+            Assert.NotEqual(0, PickAndDraw(1, 2).GetPixel(16 + 8, 2 * 16 + 8).A)
+            Using Picture = PickAndDraw(0, 1)
+                Assert.NotEqual(0, Picture.GetPixel(8, 16 + 8).A)
+                Assert.Equal(0, Picture.GetPixel(16 + 8, 2 * 16 + 8).A)
+            End Using
+        Finally
+            Press(Editor, Keys.H)
+            Finish(Editor)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TourGoesOnOnceTheViewIsScrolled()
+        Dim Editor = OpenSample()
+        Try
+            Editor.StartTour()
+            Editor.OpenProject(Main.AbiatharPath)
+            Assert.False(Editor.ButtonContinueTour.Enabled)
+            For i = 1 To 10
+                Press(Editor, Keys.Right)
+                Press(Editor, Keys.Down)
+            Next
+            Editor.StdViewer.DrawToBitmap(New Bitmap(Editor.StdViewer.Width, Editor.StdViewer.Height), Editor.StdViewer.ClientRectangle)
+            Assert.True(Editor.ButtonContinueTour.Enabled)
+        Finally
+            Main.TourExtension.StopTour()
+            Finish(Editor)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ScrollingAndZoomStayInTheirBounds()
         Dim Editor = OpenSample()
         Try
