@@ -4,9 +4,9 @@
 ''' </summary>
 Public Class BootInstaller
     Public OwnerMain As Main
-    ''' <summary>Drive of the boot disc, e.g. "D:"</summary>
+    ''' <summary>Drive letter of the boot disc, e.g. "D"</summary>
     Public SourceDrive As String
-    ''' <summary>Drive to install on, e.g. "C:"</summary>
+    ''' <summary>Drive letter to install on, e.g. "C"</summary>
     Public TargetDrive As String
     ''' <summary>The running system's folder, where bcdedit is</summary>
     Public InstallRoot As String
@@ -14,7 +14,7 @@ Public Class BootInstaller
 
     Private ReadOnly Property InstallFolder As String
         Get
-            Return TargetDrive & "\AbiatharOS"
+            Return TargetDrive & ":\AbiatharOS"
         End Get
     End Property
 
@@ -27,7 +27,7 @@ Public Class BootInstaller
     End Function
 
     Public Sub RunCopyOs()
-        My.Computer.FileSystem.CopyDirectory(SourceDrive & "\", InstallFolder, True)
+        My.Computer.FileSystem.CopyDirectory(SourceDrive & ":\", InstallFolder, True)
     End Sub
 
     ''' <summary>
@@ -42,8 +42,8 @@ Public Class BootInstaller
     End Sub
 
     Public Sub RunBcdConfig()
-        Bcdedit("/set " & BcdGuid & " device partition=" & TargetDrive)
-        Bcdedit("/set " & BcdGuid & " osdevice partition=" & TargetDrive)
+        Bcdedit("/set " & BcdGuid & " device partition=" & TargetDrive & ":")
+        Bcdedit("/set " & BcdGuid & " osdevice partition=" & TargetDrive & ":")
         Bcdedit("/set " & BcdGuid & " path \AbiatharOS\Windows\System32\winload.exe")
         Bcdedit("/set " & BcdGuid & " systemroot \AbiatharOS\Windows")
         Bcdedit("/displayorder " & BcdGuid & " /addlast")

@@ -21,7 +21,7 @@ Partial Public Class Main
             ' The audio is loaded before the list is created, so a failure here leaves no partial
             ' export.
             Try
-                snds = GalaxyAudio.FromFiles(FileConfig.AudioFiles.Audio, FileConfig.AudioFiles.AudioHed, OriginalSettings, FileConfig.AudioFiles.AudioDct)
+                snds = GalaxyAudio.FromFiles(InProject(FileConfig.AudioFiles.Audio), InProject(FileConfig.AudioFiles.AudioHed), OriginalSettings, InProject(FileConfig.AudioFiles.AudioDct))
             Catch ex As Exception
                 MsgBox("Error opening audio resources!", MsgBoxStyle.Critical)
                 Return
@@ -160,7 +160,7 @@ Partial Public Class Main
                 Dim NewSnds As New GalaxyAudio() With {.ChunkSettings = DefaultResxLookup.AudioSettings(FileConfig)}
                 Dim OldSnds As GalaxyAudio = Nothing
                 Try
-                    OldSnds = GalaxyAudio.FromFiles(FileConfig.AudioFiles.Audio, FileConfig.AudioFiles.AudioHed, DefaultResxLookup.AudioSettings(FileConfig), FileConfig.AudioFiles.AudioDct)
+                    OldSnds = GalaxyAudio.FromFiles(InProject(FileConfig.AudioFiles.Audio), InProject(FileConfig.AudioFiles.AudioHed), DefaultResxLookup.AudioSettings(FileConfig), InProject(FileConfig.AudioFiles.AudioDct))
                 Catch ex As Exception
                 End Try
                 ' 100000 and -1 are sentinels. A type whose Max is still -1 had no entries, and a
@@ -212,11 +212,11 @@ Partial Public Class Main
                             End If
                             ' The first character of the first field is the import mode. Only "="
                             ' means the file lacks a header; any other character, even an unknown
-                            ' one, is read as Type-1, and only "!" applies the header fields from
-                            ' this list.
+                            ' one, is read as Type-1. "!" and "=" apply the header fields from this
+                            ' list.
                             Dim BasicImportFlag As Char = Fields(0)(0)
                             Dim NoReplaceHeader As Boolean = (BasicImportFlag <> "="c)
-                            Dim ReplaceHeader As Boolean = (BasicImportFlag = "!"c)
+                            Dim ReplaceHeader As Boolean = (BasicImportFlag = "!"c Or BasicImportFlag = "="c)
                             ' The file is opened relative to the list's folder and before the type
                             ' is checked, so even an unrecognized entry needs its file to exist.
                             Using fs As New FileStream(Fields(2), FileMode.Open)
@@ -336,7 +336,7 @@ Partial Public Class Main
                 End If
                 ' The audio is written before the settings change, so a failed write leaves the
                 ' ranges untouched and is reported by the Catch below.
-                NewSnds.ToFiles(FileConfig.AudioFiles.Audio, FileConfig.AudioFiles.AudioHed, FileConfig.AudioFiles.AudioDct)
+                NewSnds.ToFiles(InProject(FileConfig.AudioFiles.Audio), InProject(FileConfig.AudioFiles.AudioHed), InProject(FileConfig.AudioFiles.AudioDct))
                 If UpdateLocalBounds Then
                     Dim NewHighest As Integer = Math.Max(LoadedPcMax, LoadedAdlibMax)
                     Dim LowestLowest As Integer = {LoadedPcMin, LoadedAdlibMin, LoadedImfMin}.Min

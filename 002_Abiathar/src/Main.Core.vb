@@ -629,7 +629,7 @@ Partial Public Class Main
     ''' <summary>
     ''' A file of the project's resource folder
     ''' </summary>
-    Private Shared Function InProject(ByVal File As String) As String
+    Friend Shared Function InProject(ByVal File As String) As String
         Return IO.Path.Combine(OpenedLocation, File)
     End Function
 

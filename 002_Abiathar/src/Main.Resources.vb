@@ -165,8 +165,8 @@ Partial Public Class Main
     End Sub
 
     ''' <summary>
-    ''' The sound files a user gives: the episode's default ones written into the resource folder, or AUDIO, AUDIOHED
-    ''' and AUDIODCT chosen one after another; Nothing when the user gives up
+    ''' The sound files a user gives, named within the resource folder: the episode's default ones written into it, or
+    ''' AUDIO, AUDIOHED and AUDIODCT chosen there one after another; Nothing when the user gives up
     ''' </summary>
     Private Function AskAudioFiles() As AbiatharFileConfig.AudioFilesConfig
         Dim Defaults As DefaultFileSet = DefaultResxLookup.GetFileSet(FileConfig.DefaultSet)
@@ -178,11 +178,16 @@ Partial Public Class Main
         Dim Titles As String() = {"AUDIO", "AUDIOHED", "AUDIODCT"}
         For i = 0 To 2
             If Choice = MsgBoxResult.Yes Then
-                Names(i) = InProject(Titles(i) & "." & If(FileConfig.PatchGenerator Is Nothing, "DAT", FileConfig.PatchGenerator.CKPatchExtension))
-                IO.File.WriteAllBytes(Names(i), DefaultData(FileConfig, Kinds(i)))
+                Names(i) = Titles(i) & "." & If(FileConfig.PatchGenerator Is Nothing, "DAT", FileConfig.PatchGenerator.CKPatchExtension)
+                IO.File.WriteAllBytes(InProject(Names(i)), DefaultData(FileConfig, Kinds(i)))
             Else
                 Names(i) = AskFile(False, "Choose the " & Titles(i) & " file", "All files|*.*", OpenedLocation)
                 If Names(i) = "" Then Return Nothing
+                If Not IsInProjectDir(Names(i)) Then
+                    MsgBox("File does not reside in resource directory!", MsgBoxStyle.Exclamation)
+                    Return Nothing
+                End If
+                Names(i) = GetRelativeFilename(Names(i))
             End If
         Next
         Return New AbiatharFileConfig.AudioFilesConfig With {.Audio = Names(0), .AudioHed = Names(1), .AudioDct = Names(2), .ImfStart = FileConfig.AudioSettings.ImfStart}

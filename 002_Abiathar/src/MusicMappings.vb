@@ -22,7 +22,7 @@ Public Class MusicMappings
         End If
 
         Try
-            Audio = FMod.GalaxyAudio.FromFiles(DepsFile.AudioFiles.Audio, DepsFile.AudioFiles.AudioHed, DefaultResxLookup.AudioSettings(DepsFile), DepsFile.AudioFiles.AudioDct)
+            Audio = FMod.GalaxyAudio.FromFiles(Main.InProject(DepsFile.AudioFiles.Audio), Main.InProject(DepsFile.AudioFiles.AudioHed), DefaultResxLookup.AudioSettings(DepsFile), Main.InProject(DepsFile.AudioFiles.AudioDct))
         Catch ex As Exception
             MsgBox("Error loading audio files: " & ex.ToString(), MsgBoxStyle.Critical Or MsgBoxStyle.OkOnly)
             Me.DialogResult = Windows.Forms.DialogResult.Cancel
@@ -182,7 +182,7 @@ Public Class MusicMappings
                 ' This is recomputed after the swap so that a lowered ImfStart from imports is
                 ' used when writing, not the settings loaded when the dialog was shown.
                 Audio.ChunkSettings = DefaultResxLookup.AudioSettings(DepsFile)
-                Audio.ToFiles(DepsFile.AudioFiles.Audio, DepsFile.AudioFiles.AudioHed, DepsFile.AudioFiles.AudioDct)
+                Audio.ToFiles(Main.InProject(DepsFile.AudioFiles.Audio), Main.InProject(DepsFile.AudioFiles.AudioHed), Main.InProject(DepsFile.AudioFiles.AudioDct))
             End If
         Catch ex As Exception
             ' If the audio write fails, Cancel restores the old config and keeps the dialog open,
@@ -393,7 +393,7 @@ Public Class MusicMappings
                 Chunks.AdlibEnd = .AdlibEnd
             End With
         End With
-        Dim Audio As FMod.GalaxyAudio = FMod.GalaxyAudio.FromFiles(Project.AudioFiles.Audio, Project.AudioFiles.AudioHed, Chunks, Project.AudioFiles.AudioDct)
+        Dim Audio As FMod.GalaxyAudio = FMod.GalaxyAudio.FromFiles(Main.InProject(Project.AudioFiles.Audio), Main.InProject(Project.AudioFiles.AudioHed), Chunks, Main.InProject(Project.AudioFiles.AudioDct))
 
         ' The scan starts at the project's possibly extended ImfStart, so imported songs below the
         ' game range are migrated too.

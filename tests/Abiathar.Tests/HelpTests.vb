@@ -81,7 +81,7 @@ Public Class HelpTests
 
     ''' <summary>
     ''' The install as OS | Install runs it, through the stand-ins for Windows PE's bcdedit (stubs/peos) under
-    ''' SYSTEMROOT, with the boot disc and the hard disk given as folders
+    ''' SYSTEMROOT, with the drive letters of the boot disc and the hard disk (their "D:" and "C:" folders here)
     ''' </summary>
     <Fact>
     Public Sub InstallRunsThroughTheStandInsToItsFlagFile()
@@ -90,14 +90,14 @@ Public Class HelpTests
             Dim Stubs = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "stubs", "peos", "Windows"))
             Environment.SetEnvironmentVariable("SYSTEMROOT", Stubs)
             Environment.SetEnvironmentVariable("STANDIN_LOG", Path.Combine(Main.OpenedLocation, "standin.log"))
-            Dim Disc = Path.Combine(Main.OpenedLocation, "disc"), Disk = Path.Combine(Main.OpenedLocation, "disk")
+            Dim Disc = Path.GetFullPath("D:"), Disk = Path.GetFullPath("C:")
             Directory.CreateDirectory(Path.Combine(Disc, "Windows"))
             File.WriteAllText(Path.Combine(Disc, "Windows", "winload.exe"), "boot")
             Directory.CreateDirectory(Disk)
             Dim Drives As Action(Of Form) = Sub(Dialog)
                                                 Dim Window = DirectCast(Dialog, PeosInstallDisks)
-                                                Window.TextCD.Text = Disc
-                                                Window.TextDisk.Text = Disk
+                                                Window.TextCD.Text = "D"
+                                                Window.TextDisk.Text = "C"
                                                 ' As its Install button does where both are drives of the right kinds
                                                 Window.DialogResult = DialogResult.OK
                                             End Sub
@@ -108,6 +108,7 @@ Public Class HelpTests
             Assert.Matches("^\{[0-9a-f\-]{36}\}$", Guid)
             Dim Calls = File.ReadAllLines(Path.Combine(Main.OpenedLocation, "standin.log"))
             Assert.StartsWith("bcdedit.exe /create", Calls(0))
+            Assert.Contains("bcdedit.exe /set " & Guid & " device partition=C:", Calls)
             Assert.Equal("bcdedit.exe /displayorder " & Guid & " /addlast", Calls.Last())
         Finally
             Environment.SetEnvironmentVariable("SYSTEMROOT", OldRoot)

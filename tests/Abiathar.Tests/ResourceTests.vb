@@ -189,19 +189,32 @@ Public Class ResourceTests
     End Sub
 
     <Fact>
-    Public Sub SoundListExportedAndImportedBackLeavesTheSoundsUnchanged()
+    Public Sub SoundFilesAreTheProjectsAndTheirListsExportedAndImportedBackLeaveTheSoundsUnchanged()
         Try
             Dialogs.Answer(Sub() Editor.ResourcesToolStripMenuItem.PerformClick(), "No", InProject("AUDIO.CK4"), InProject("AUDIOHED.CK4"), InProject("AUDIODCT.CK4"))
+            Assert.Equal("AUDIOHED.CK4", Main.FileConfig.AudioFiles.AudioHed)
+            Dim Patches = File.ReadAllLines(Editor.WritePatches())
+            Assert.Contains("%patchfile $20DF0 AUDIOHED.CK4", Patches)
+            Assert.Contains("%patchfile $354F6 AUDIODCT.CK4", Patches)
             Dim Settings = DefaultResxLookup.AudioSettings(Main.FileConfig)
             Dim Before = GalaxyAudio.FromFiles(InProject("AUDIO.CK4"), InProject("AUDIOHED.CK4"), Settings, InProject("AUDIODCT.CK4"))
             Dim List = InProject("sounds.asnds")
-            Dialogs.Answer(Sub() Editor.ExportToolStripMenuItem1.PerformClick(), "Yes", List, "OK")
-            Assert.True(File.Exists(List))
-            Dialogs.Answer(Sub() Editor.ImportToolStripMenuItem1.PerformClick(), List, "OK")
+            Dim Export = Sub(Type1 As String) Dialogs.Answer(Sub() Editor.ExportToolStripMenuItem1.PerformClick(), Type1, List, "OK")
+            Dim Import = Sub() Dialogs.Answer(Sub() Editor.ImportToolStripMenuItem1.PerformClick(), List, "OK")
+            Export("Yes")
+            Import()
             Dim After = GalaxyAudio.FromFiles(InProject("AUDIO.CK4"), InProject("AUDIOHED.CK4"), Settings, InProject("AUDIODCT.CK4"))
             For Chunk = 0 To SampleGame.LastChunk
                 Assert.Equal(Before.RawData(Chunk), After.RawData(Chunk))
             Next
+            ' Type-0 files leave the sounds' headers to the list's "=" lines: exported again, the list is the same
+            Dim Entries = Function() File.ReadAllLines(List).Where(Function(l) Not l.StartsWith("'")).ToArray()
+            Export("No")
+            Dim Listed = Entries()
+            Assert.Contains("=000|PC|sounds000PC.SND|7", Listed)
+            Import()
+            Export("No")
+            Assert.Equal(Listed, Entries())
         Finally
             Finish()
         End Try
@@ -210,7 +223,7 @@ Public Class ResourceTests
     <Fact>
     Public Sub SongMappingIsKept()
         Try
-            Main.FileConfig.AudioFiles = New AbiatharFileConfig.AudioFilesConfig With {.Audio = InProject("AUDIO.CK4"), .AudioHed = InProject("AUDIOHED.CK4"), .AudioDct = InProject("AUDIODCT.CK4"), .ImfStart = SampleGame.ImfChunk}
+            Main.FileConfig.AudioFiles = New AbiatharFileConfig.AudioFilesConfig With {.Audio = "AUDIO.CK4", .AudioHed = "AUDIOHED.CK4", .AudioDct = "AUDIODCT.CK4", .ImfStart = SampleGame.ImfChunk}
             Dim Assign As Action(Of Form) = Sub(Dialog)
                                                 Dim Window = DirectCast(Dialog, MusicMappings)
                                                 Window.LsvLevels.Items(0).Selected = True
