@@ -580,11 +580,12 @@ Partial Public Class Main
     End Sub
 
     ''' <summary>
-    ''' Finds again, across the current level, the tiles the find highlight marks
+    ''' Has the find highlight look again for the tiles it marks, on each level when it is next drawn
     ''' </summary>
     Public Shared Sub RefreshFindPlane()
-        If CurLevel Is Nothing OrElse Not LevelViewStates.ContainsKey(CurLevelID) Then Return
-        LevelViewStates(CurLevelID).GetPlaneByName(Of FindRenderPlane)("Abiathar:Find").FullUpdate()
+        For Each View In LevelViewStates.Values
+            View.GetPlaneByName(Of FindRenderPlane)("Abiathar:Find").Initialized = False
+        Next
     End Sub
 #End Region
 
