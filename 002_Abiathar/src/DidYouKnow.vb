@@ -7,12 +7,12 @@ Public Class DidYouKnow
         Opacity = Math.Min(1, Opacity) - 0.02
         If Opacity <= 0 Then
             TimerFadeTips.Stop()
-            Hide()
+            Close()
         End If
     End Sub
 
     Private Sub LabelTip_Click(sender As Object, e As EventArgs) Handles LabelTip.Click
         TimerFadeTips.Stop()
-        Hide()
+        Close()
     End Sub
 End Class

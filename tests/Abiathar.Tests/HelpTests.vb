@@ -43,6 +43,27 @@ Public Class HelpTests
     End Sub
 
     <Fact>
+    Public Sub FadedTipLeavesTheKeyboardAndNoWindowOpen()
+        Try
+            Main.GeneralConfig.ShowDidYouKnow = True
+            Editor.ShowTip("Tip", False)
+            Dim Tip = Application.OpenForms.OfType(Of DidYouKnow)().Single()
+            Assert.True(Tip.Visible)
+            Tip.Opacity = 0.02
+            Dim Until As Date = Now.AddSeconds(5)
+            While Tip.Visible And Now < Until
+                Application.DoEvents()
+            End While
+            Assert.False(Application.OpenForms.Cast(Of Form)().Any(Function(f) f IsNot Editor AndAlso f.ContainsFocus))
+            Finish()
+            Assert.Empty(Application.OpenForms)
+        Finally
+            Main.GeneralConfig.ShowDidYouKnow = False
+            Finish()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub TourMovesOnWhenAProjectIsOpened()
         Try
             Editor.CloseWorkingSet(False)
