@@ -76,7 +76,8 @@ Public Class TileRenderPlane
         ' locked.
         If NewDraw Or OldDraw Then
             'Copy the tile image into the bitmap overwriting the section that covers it.
-            Dim BSrc As BitmapData = StaticImage.LockBits(New Rectangle(X * 16, Y * 16, 16, 16), ImageLockMode.WriteOnly, PixelFormat.Format32bppPArgb)
+            ' The whole image is locked: Mono's libgdiplus also writes a locked part back at (0,0)
+            Dim BSrc As BitmapData = StaticImage.LockBits(New Rectangle(0, 0, StaticImage.Width, StaticImage.Height), ImageLockMode.ReadWrite, PixelFormat.Format32bppPArgb)
             Dim CopyFrom(1024) As Byte
             ' When the new tile is not drawn, CopyFrom stays zeroed and the cell is cleared to
             ' transparent.
@@ -88,7 +89,7 @@ Public Class TileRenderPlane
             End If
             ' Each row is 16 pixels at 4 bytes, which is 64 bytes.
             For I As Integer = 0 To 15
-                Marshal.Copy(CopyFrom, I * 64, BSrc.Scan0 + I * BSrc.Stride, 64)
+                Marshal.Copy(CopyFrom, I * 64, BSrc.Scan0 + (Y * 16 + I) * BSrc.Stride + X * 64, 64)
             Next
             StaticImage.UnlockBits(BSrc)
 

@@ -62,6 +62,27 @@ Public Class ViewTests
     End Sub
 
     <Fact>
+    Public Sub PlacedTileIsDrawnOnlyAtItsPlace()
+        Dim Editor = OpenSample()
+        Try
+            Press(Editor, Keys.F7)
+            Press(Editor, Keys.F11)
+            Main.SelTile(0) = 5
+            Using Before = Main.LevelPicture(0)
+                Raise(Editor.StdViewer, "OnClick", New MouseEventArgs(MouseButtons.Left, 1, 32 + 5, 32 + 5, 0))
+                Using After = Main.LevelPicture(0)
+                    Assert.Equal(PaletteColor(SampleGame.TileColor(5, 1, 1)), After.GetPixel(16 + 1, 16 + 1).ToArgb())
+                    Assert.All(Enumerable.Range(0, 256), Sub(i) Assert.Equal(Before.GetPixel(i Mod 16, i \ 16), After.GetPixel(i Mod 16, i \ 16)))
+                End Using
+            End Using
+        Finally
+            Press(Editor, Keys.F1)
+            Press(Editor, Keys.F9)
+            Finish(Editor)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ClicksAndDragsReachTheToolAtTheTileUnderTheMouse()
         Dim Editor = OpenSample()
         Try
