@@ -69,6 +69,7 @@ Module Main
                         Shell(dataLine(1), AppWinStyle.NormalFocus, True)
                 End Select
             Next
+            client.Dispose()
             Console.WriteLine("Update complete!")
             If go <> "" Then
                 Shell(go, AppWinStyle.NormalFocus, False)
