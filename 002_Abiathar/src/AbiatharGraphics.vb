@@ -131,7 +131,7 @@ Public Class BitmapGraphics
                 x = (ID Mod 18) * 17
         End Select
         ' An ID past the image bottom gives Nothing instead of throwing.
-        If x + 16 > Image.Width Or y + 16 > Image.Height Then Return Nothing
+        If x + 16 > Image.Width Or y + 16 > Image.Height Then Bmp.Dispose() : Return Nothing
         Using G As Graphics = Graphics.FromImage(Bmp)
             G.DrawImage(Image, New Rectangle(0, 0, 16, 16), x, y, 16, 16, GraphicsUnit.Pixel, Remap)
         End Using
@@ -164,10 +164,10 @@ Public Class BitmapGraphics
                 maskx = x + 288
                 ModkeenMask = True
         End Select
-        If x + 16 > Image.Width Then Return Nothing
-        If y + 16 > Image.Height Then Return Nothing
+        If x + 16 > Image.Width Then Bmp.Dispose() : Return Nothing
+        If y + 16 > Image.Height Then Bmp.Dispose() : Return Nothing
         ' maskx stays 0 outside Modkeen format, so this check always passes there.
-        If maskx + 16 > Image.Width Then Return Nothing
+        If maskx + 16 > Image.Width Then Bmp.Dispose() : Return Nothing
         Using G As Graphics = Graphics.FromImage(Bmp)
             G.DrawImage(Image, New Rectangle(0, 0, 16, 16), x, y, 16, 16, GraphicsUnit.Pixel, Remap)
         End Using
@@ -178,6 +178,7 @@ Public Class BitmapGraphics
                 G.DrawImage(Image, New Rectangle(0, 0, 16, 16), maskx, y, 16, 16, GraphicsUnit.Pixel)
             End Using
             ApplyModkeenMask(Bmp, Mask)
+            Mask.Dispose()
         Else
             ' The key colour (204,255,204) is matched after remapping, on the recoloured tile.
             Bmp.MakeTransparent(Color.FromArgb(204, 255, 204))
