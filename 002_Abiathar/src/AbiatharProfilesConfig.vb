@@ -682,7 +682,7 @@ Public Class AbiatharProfilesConfig
         Next
 
         ' Difficulty handling
-        Dim normalIDs(,) As Integer = {{5, 23, 24}, {17, 49, 50}, {53, 79, 83}}
+        Dim normalIDs(,) As Integer = {{5, 17, 53}, {23, 49, 79}, {24, 50, 83}}
         For sDiff As Integer = 0 To 2
             Dim normalEntry As New AbiatharFileConfig.LevelInspectorConfig.LevelInspectorConfigEntry()
             Dim normalAppliesTo As New List(Of Integer)
