@@ -35,8 +35,8 @@ Public Class CircleFillTool
             For plane As Byte = 0 To 2
                 Dim Tile As UShort = Response.SelTiles(plane)
 
-                ' Only planes in the Show state are filled; all other planes keep their tiles.
-                If Response.PlaneStates(plane) = AbiatharPlaneStates.Show Then
+                ' Only planes in the Active state are filled; all other planes keep their tiles.
+                If Response.PlaneStates(plane) = AbiatharPlaneStates.Active Then
                     ' Columns outside the level are skipped, so a circle may run past the left or
                     ' right edge.
                     For x2 As Decimal = Math.Ceiling(FirstCorner.X - Radius) To Math.Floor(FirstCorner.X + Radius)
