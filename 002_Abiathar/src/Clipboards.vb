@@ -68,7 +68,9 @@ Public Class Clipboards
                     ' only if this block holds them.
                     Main.RenderLevelInViewer(Nothing, g, Main.CopiedBlockViewStates(i), 16, False, True, Function(Plane As ILevelRenderPlane) (Plane.LevelPlane > LevelPlaneCodes.Infoplane) OrElse (Block(Plane.LevelPlane) IsNot Nothing))
                 End Using
+                Dim OldImage = ClipPictures(i).Image
                 ClipPictures(i).Image = bmp
+                If OldImage IsNot Nothing Then OldImage.Dispose()
                 ' Previews are shrunk only when they don't fit. Smaller ones stay at their real
                 ' size, centered.
                 ClipPictures(i).SizeMode = If(bmp.Width > ClipPictures(i).Width Or bmp.Height > ClipPictures(i).Height, PictureBoxSizeMode.Zoom, PictureBoxSizeMode.CenterImage)
