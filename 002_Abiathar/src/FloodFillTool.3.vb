@@ -42,7 +42,7 @@ Public Class FloodFillTool
 
             Dim Undo As New TileUndo(Response.CurLevelID)
 
-            Dim ToFill As New List(Of System.UInt16)
+            Dim ToFill As New List(Of Long)
             ' Cells outside the level never join. With no bounding plane, every cell in the level
             ' joins.
             Dim IsBounded = Function(XPos As Integer, YPos As Integer) As Boolean
@@ -56,38 +56,43 @@ Public Class FloodFillTool
             ' Four orthogonal neighbours only, so diagonal contact does not connect regions.
             Dim Offsets(,) As Short = {{0, 1}, {1, 0}, {0, -1}, {-1, 0}}
 
-            Dim FillProcess As Action(Of System.UInt16, System.UInt16) = Sub(XPos As System.UInt16, YPos As System.UInt16)
-                                                                             For J = 1 To Offsets.GetLength(0)
-                                                                                 Dim NewX As Integer = XPos + Offsets(J - 1, 0)
-                                                                                 Dim NewY As Integer = YPos + Offsets(J - 1, 1)
-                                                                                 ' A cell key is X * 256 + Y in a UInt16. For
-                                                                                 ' example, (3, 10) gives 778, which decodes as 778 \
-                                                                                 ' 256 = 3 and 778 Mod 256 = 10. Keys are only
-                                                                                 ' defined for coordinates below 256.
-                                                                                 If IsBounded(NewX, NewY) AndAlso Not ToFill.Contains(CType(NewX * 256 + NewY, System.UInt16)) Then
-                                                                                     ToFill.Add(CType(NewX * 256 + NewY, System.UInt16))
-                                                                                     FillProcess(CType(NewX, System.UInt16), CType(NewY, System.UInt16))
-                                                                                 End If
-                                                                             Next
+            Dim FillProcess As Action(Of System.UInt16, System.UInt16) = Sub(StartX As System.UInt16, StartY As System.UInt16)
+                                                                             Dim Pending As New Stack(Of Long)
+                                                                             Pending.Push(CLng(StartX) * 65536 + StartY)
+                                                                             While Pending.Count > 0
+                                                                                 Dim Cur As Long = Pending.Pop()
+                                                                                 Dim XPos As Integer = CInt(Cur \ 65536), YPos As Integer = CInt(Cur Mod 65536)
+                                                                                 For J = 1 To Offsets.GetLength(0)
+                                                                                     Dim NewX As Integer = XPos + Offsets(J - 1, 0)
+                                                                                     Dim NewY As Integer = YPos + Offsets(J - 1, 1)
+                                                                                     ' A cell key is X * 65536 + Y in a Long. For
+                                                                                     ' example, (3, 10) gives 196618, which decodes as
+                                                                                     ' 196618 \ 65536 = 3 and 196618 Mod 65536 = 10.
+                                                                                     If IsBounded(NewX, NewY) AndAlso Not ToFill.Contains(CLng(NewX) * 65536 + NewY) Then
+                                                                                         ToFill.Add(CLng(NewX) * 65536 + NewY)
+                                                                                         Pending.Push(CLng(NewX) * 65536 + NewY)
+                                                                                     End If
+                                                                                 Next
+                                                                             End While
                                                                          End Sub
 
-            ' The seed is added before recursing so its neighbours do not add it again.
-            ToFill.Add(CType(X * 256 + Y, System.UInt16))
+            ' The seed is added before filling so its neighbours do not add it again.
+            ToFill.Add(CLng(X) * 65536 + Y)
             FillProcess(X, Y)
 
             Dim NewTile As System.UInt16, OldTile As System.UInt16
             For I = 0 To 2
                 NewTile = Response.SelTiles(I)
                 If FillLayers(I) Then
-                    For Each Tile As System.UInt16 In ToFill
-                        OldTile = CurLevel.Data(CType(Tile \ 256, System.UInt16), CType(Tile Mod 256, System.UInt16), CByte(I))
+                    For Each Tile As Long In ToFill
+                        OldTile = CurLevel.Data(CType(Tile \ 65536, System.UInt16), CType(Tile Mod 65536, System.UInt16), CByte(I))
                         ' Every region cell is recorded for undo, even if it already holds the new
                         ' tile.
-                        Undo.AddModTile(CType(Tile \ 256, System.UInt16), CType(Tile Mod 256, System.UInt16), CByte(I), _
+                        Undo.AddModTile(CType(Tile \ 65536, System.UInt16), CType(Tile Mod 65536, System.UInt16), CByte(I), _
                             OldTile, NewTile)
-                        CurLevel.Data(CType(Tile \ 256, System.UInt16), CType(Tile Mod 256, System.UInt16), CByte(I)) = NewTile
+                        CurLevel.Data(CType(Tile \ 65536, System.UInt16), CType(Tile Mod 65536, System.UInt16), CByte(I)) = NewTile
                         Response.ViewState.MarkTileDirty(Response.CurLevelID, CType(I, Byte), _
-                            CType(Tile \ 256, System.UInt16), CType(Tile Mod 256, System.UInt16), NewTile, OldTile)
+                            CType(Tile \ 65536, System.UInt16), CType(Tile Mod 65536, System.UInt16), NewTile, OldTile)
                     Next
                 End If
             Next
