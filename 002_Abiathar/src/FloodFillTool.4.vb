@@ -17,7 +17,8 @@ Public Class FloodFillTool : Inherits StandardAbiatharLevelTool
         Next
 
         Dim Undo As New TileUndo(Response.CurLevelID)
-        Dim UsedPoints As New List(Of UShort)
+        Dim UsedPoints As New List(Of Long)
+        Dim Pending As New Stack(Of Long)
         ' Determinant function: Layers don't have boundary values, and region is restricted to the level bounds.
         Dim Determinant As New Func(Of Integer, Integer, Boolean)(Function(XPos As Integer, YPos As Integer) As Boolean
                                                                       ' Nothing outside the level joins. With no bound
@@ -46,36 +47,40 @@ Public Class FloodFillTool : Inherits StandardAbiatharLevelTool
         Orientation(2, 1) = -1
         Orientation(3, 0) = -1
         Orientation(3, 1) = 0
-        ' Depth-first and recursive. The lambda calls itself through the captured Explore
-        ' variable, and the depth can reach the region's tile count.
+        ' Depth-first. The lambda pushes new spots onto the captured Pending stack, and the
+        ' loop below pops them until none remain.
         Dim Explore As New Action(Of UShort, UShort)(Sub(XPos, YPos)
                                                          Dim dx As Integer, dy As Integer
                                                          For count6 = 1 To Orientation.GetLength(0)
                                                              dx = XPos + Orientation(count6 - 1, 0)
                                                              dy = YPos + Orientation(count6 - 1, 1)
                                                              If Determinant(dx, dy) Then
-                                                                 ' A spot is stored as X * 256 + Y and read back with
-                                                                 ' \ 256 and Mod 256, so (3, 5) becomes 773. Marking
-                                                                 ' a spot before recursing keeps it from being
+                                                                 ' A spot is stored as X * 65536 + Y and read back with
+                                                                 ' \ 65536 and Mod 65536, so (3, 5) becomes 196613. Marking
+                                                                 ' a spot before pushing it keeps it from being
                                                                  ' visited twice.
-                                                                 If Not UsedPoints.Contains(CUShort(dx * 256 + dy)) Then
-                                                                     UsedPoints.Add(CUShort(dx * 256 + dy))
-                                                                     Explore(CUShort(dx), CUShort(dy))
+                                                                 If Not UsedPoints.Contains(CLng(dx) * 65536 + dy) Then
+                                                                     UsedPoints.Add(CLng(dx) * 65536 + dy)
+                                                                     Pending.Push(CLng(dx) * 65536 + dy)
                                                                  End If
                                                              End If
                                                          Next
                                                      End Sub)
         ' The clicked spot is seeded first so it is filled and never re-entered from a neighbour.
-        UsedPoints.Add(CUShort(X * 256 + Y))
+        UsedPoints.Add(CLng(X) * 65536 + Y)
         Explore(X, Y)
+        While Pending.Count > 0
+            Dim Spot = Pending.Pop()
+            Explore(CUShort(Spot \ 65536), CUShort(Spot Mod 65536))
+        End While
         ' Writing only after the search finishes keeps new values from changing which tiles match
         ' during the search.
         For countc = 0 To 2 ' Go through each tile in each plane of the usedpoints coord list
             If FillLayers(countc) Then
                 For Each Point In UsedPoints
                     ' AddModTile takes the old tile before the new one.
-                    Undo.AddModTile(CUShort(Point \ 256), CUShort(Point Mod 256), CByte(countc), CurLevel(CUShort(Point \ 256), CUShort(Point Mod 256), CByte(countc)), Response.SelTiles(countc))
-                    CurLevel(CUShort(Point \ 256), CUShort(Point Mod 256), CByte(countc)) = Response.SelTiles(countc)
+                    Undo.AddModTile(CUShort(Point \ 65536), CUShort(Point Mod 65536), CByte(countc), CurLevel(CUShort(Point \ 65536), CUShort(Point Mod 65536), CByte(countc)), Response.SelTiles(countc))
+                    CurLevel(CUShort(Point \ 65536), CUShort(Point Mod 65536), CByte(countc)) = Response.SelTiles(countc)
                 Next
                 Response.ViewState.MarkPlaneDirty(Response.CurLevelID, CByte(countc))
             End If
