@@ -46,8 +46,8 @@ Public Class FloodFillTool : Inherits StandardAbiatharLevelTool
             Next
 
             Dim FillUndo As New TileUndo(Response.CurLevelID)
-            Dim RemoveList As New List(Of UShort)
-            Dim AddList As New List(Of UShort), BannedList As New List(Of UShort)
+            Dim RemoveList As New List(Of Long)
+            Dim AddList As New List(Of Long), BannedList As New List(Of Long)
 
             ' A tile is legal if it is inside the level and matches the start tile on every bound
             ' plane. With no bound plane checked, every in-level tile passes and the fill covers
@@ -64,26 +64,26 @@ Public Class FloodFillTool : Inherits StandardAbiatharLevelTool
             ' These are the four edge neighbours only; diagonals never spread the fill.
             Dim ManhattanVectors As Short(,) = {{0, 1}, {1, 0}, {0, -1}, {-1, 0}}
 
-            ' A tile is keyed as X * 256 + Y, so (3, 5) becomes 773. Decoding with >> 8 and And
-            ' &HFF only round-trips while X and Y are both below 256.
-            AddList.Add(X * 256US + Y)
+            ' A tile is keyed as X * 65536 + Y, so (3, 5) becomes 196613. Decoding with >> 16 and And
+            ' &HFFFF round-trips for any X and Y that fit in a UShort.
+            AddList.Add(CLng(X) * 65536 + Y)
             ' This is breadth-first, one ring per pass. AddList collects the next frontier while
             ' the current one is walked.
             While AddList.Count <> 0
                 ' Move everything from AddList to RemoveList
-                Dim NewRemoveList As List(Of UShort) = AddList.ToList
+                Dim NewRemoveList As List(Of Long) = AddList.ToList
                 AddList.Clear()
 
                 ' Iterate through the newly added things
-                For Each Current As UShort In NewRemoveList
+                For Each Current As Long In NewRemoveList
                     ' Don't process what has been done
                     If BannedList.Contains(Current) Then Continue For
 
                     ' Ban this!
                     BannedList.Add(Current)
 
-                    Dim CurX As UShort = Current >> 8
-                    Dim CurY As Integer = Current And &HFF
+                    Dim CurX As Integer = CInt(Current >> 16)
+                    Dim CurY As Integer = CInt(Current And &HFFFFL)
 
                     If CheckLegality(CurX, CurY) Then
                         If RemoveList.Contains(Current) Then Continue For
@@ -91,11 +91,11 @@ Public Class FloodFillTool : Inherits StandardAbiatharLevelTool
                         For TestAdd As Integer = 0 To 3
                             Dim NewX As Integer = CurX + ManhattanVectors(TestAdd, 0)
                             Dim NewY As Integer = CurY + ManhattanVectors(TestAdd, 1)
-                            Dim NewValue As Integer = NewX * 256 + NewY
-                            ' Negative keys are dropped here, and keys outside the level are
+                            Dim NewValue As Long = CLng(NewX) * 65536 + NewY
+                            ' Negative coordinates are dropped here, and keys outside the level are
                             ' rejected later by CheckLegality. Duplicates within one frontier are
                             ' skipped.
-                            If (NewValue < 0 OrElse AddList.Contains(NewValue)) Then Continue For
+                            If (NewX < 0 OrElse NewY < 0 OrElse AddList.Contains(NewValue)) Then Continue For
                             AddList.Add(NewValue)
                         Next
                     End If
@@ -107,9 +107,9 @@ Public Class FloodFillTool : Inherits StandardAbiatharLevelTool
                 ' The same selected tile is written to every tile in the region on this plane.
                 Dim FillThisPlane As UShort = Response.SelTiles(Plane)
                 If FillLayers(Plane) Then
-                    For Each FillTile As UShort In RemoveList
-                        Dim NewX As Integer = FillTile >> 8
-                        Dim NewY As Integer = FillTile And &HFF
+                    For Each FillTile As Long In RemoveList
+                        Dim NewX As Integer = CInt(FillTile >> 16)
+                        Dim NewY As Integer = CInt(FillTile And &HFFFFL)
                         Dim OldTile As UShort = CurLevel.Data(NewX, NewY, Plane)
                         ' Trash this tile!
                         FillUndo.AddModTile(NewX, NewY, Plane, OldTile, FillThisPlane)
