@@ -333,10 +333,10 @@ Public Class LevelInspectorTool
         Dim VeryManyAnimsFound As Boolean = False
         ' Skipped when the level is narrower than 24 or shorter than 17.
         If Not BadSize Then
-            For Y As Integer = 1 To Level.Height - 14
+            For Y As Integer = 1 To Level.Height - 13
                 ' The window is 21 columns by 14 rows, and its top-left corner moves one tile at a
                 ' time.
-                For X As Integer = 1 To Level.Width - 21
+                For X As Integer = 1 To Level.Width - 20
                     Dim WindowAnimCount As Integer = 0
                     For Y2 As Integer = 0 To 13
                         ' A scroll divider row or column ends the count in that direction, so
@@ -354,13 +354,13 @@ Public Class LevelInspectorTool
                     If WindowAnimCount > 90 Then
                         ' The notice is placed 11 columns and 8 rows in from the window's top-left
                         ' tile.
-                        AddLocatedNotice(Errors, String.Format("Too many tiles ({0}) animate in [", WindowAnimCount) & CoordText(X, Y) & ", " & CoordText(X + 23, Y + 17) & "]", X + 11, Y + 8)
+                        AddLocatedNotice(Errors, String.Format("Too many tiles ({0}) animate in [", WindowAnimCount) & CoordText(X, Y) & ", " & CoordText(X + 20, Y + 13) & "]", X + 11, Y + 8)
                         VeryManyAnimsFound = True
                         ' The first error ends the whole scan, together with the check after the
                         ' inner loop. The warning is only ever added once.
                         Exit For
                     ElseIf WindowAnimCount > 80 And Not AnimPoolsFound Then
-                        AddLocatedNotice(Warnings, String.Format("Many tiles ({0}) animate in [", WindowAnimCount) & CoordText(X, Y) & ", " & CoordText(X + 23, Y + 17) & "]", X + 11, Y + 8)
+                        AddLocatedNotice(Warnings, String.Format("Many tiles ({0}) animate in [", WindowAnimCount) & CoordText(X, Y) & ", " & CoordText(X + 20, Y + 13) & "]", X + 11, Y + 8)
                         AnimPoolsFound = True
                     End If
                 Next
