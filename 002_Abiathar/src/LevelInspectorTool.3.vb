@@ -202,7 +202,7 @@ Public Class LevelInspectorTool
                         ' target row and going down, that each have a nonzero animation offset and
                         ' zero animation time.
                         For counter As Integer = 0 To 2
-                            If counter >= Level.Height Then
+                            If TargetTest.Y + counter >= Level.Height Then
                                 LinkedPresent = False
                                 Exit For
                             End If
@@ -314,8 +314,8 @@ Public Class LevelInspectorTool
         If Not BigBlowup Then
             ' Slides a 24x17 tile window one tile at a time. BigBlowup already blocks levels
             ' smaller than that.
-            For BeginY As Integer = 1 To Level.Height - 17
-                For BeginX As Integer = 1 To Level.Width - 24
+            For BeginY As Integer = 1 To Level.Height - 16
+                For BeginX As Integer = 1 To Level.Width - 23
                     Dim Count As Integer = 0
                     Dim SpecialTypes As List(Of UInt16)() = {New List(Of UInt16), New List(Of UInt16)}
                     For y As Integer = 0 To 16
