@@ -451,8 +451,8 @@ Public Class LevelInspectorTool
         If LookForLowLevelCrash Then
             ' The window is 21 by 14 tiles with a one-based top-left corner. The loop limits keep
             ' it inside the array.
-            For TopCornerY As Integer = 1 To Level.Height - 14
-                For TopCornerX As Integer = 1 To Level.Width - 21
+            For TopCornerY As Integer = 1 To Level.Height - 13
+                For TopCornerX As Integer = 1 To Level.Width - 20
                     'count the number of animations within 21 by 14 tiles
                     Dim AnimationCount As Integer = 0
 
@@ -471,7 +471,7 @@ Public Class LevelInspectorTool
 
                     If AnimationCount > 90 Then
                         WarningAddWithLocation(errors, String.Format("Too many tiles ({0}) animate in [", AnimationCount) & _
-                        MouseCoordinate(TopCornerX, TopCornerY) & ", " & MouseCoordinate(TopCornerX + 23, TopCornerY + 17) & "]", _
+                        MouseCoordinate(TopCornerX, TopCornerY) & ", " & MouseCoordinate(TopCornerX + 20, TopCornerY + 13) & "]", _
                         TopCornerX + 11, TopCornerY + 8)
                         ceilingAnimationError = True
                         ' The first error ends the scan, which also leaves the outer loop below.
@@ -479,7 +479,7 @@ Public Class LevelInspectorTool
                         Exit For
                     ElseIf AnimationCount > 80 And Not ceilingAnimationWarning Then
                         WarningAddWithLocation(warnings, String.Format("Many tiles ({0}) animate in [", AnimationCount) & _
-                        MouseCoordinate(TopCornerX, TopCornerY) & ", " & MouseCoordinate(TopCornerX + 23, TopCornerY + 17) & "]", _
+                        MouseCoordinate(TopCornerX, TopCornerY) & ", " & MouseCoordinate(TopCornerX + 20, TopCornerY + 13) & "]", _
                         TopCornerX + 11, TopCornerY + 8)
                         ceilingAnimationWarning = True
                     End If
