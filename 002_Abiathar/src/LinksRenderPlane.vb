@@ -87,10 +87,10 @@ Public Class LinksRenderPlane
             ' Draw highlighted ones next.
 
             For Each Highlight In HighlightedSources
-                ' Every highlighted point must still be a link source, or First throws.
-                Dim Highlighted As Tuple(Of Point, Point) = Links.First(Function(l) l.Item1 = Highlight)
+                ' A highlighted point that is no longer a link source is skipped.
+                Dim Highlighted As Tuple(Of Point, Point) = Links.FirstOrDefault(Function(l) l.Item1 = Highlight)
 
-                DrawLine(Highlighted, HighlightColor)
+                If Highlighted IsNot Nothing Then DrawLine(Highlighted, HighlightColor)
             Next
         End Using
     End Sub
