@@ -186,7 +186,7 @@ Partial Public Class Main
                             ' Blank and comment lines are skipped but still counted for error
                             ' messages.
                             If String.IsNullOrEmpty(Line) OrElse Line.StartsWith("'") Then Continue While
-                            If Line = "CONFIG FORCEIMF" And OldSnds IsNot Nothing Then
+                            If Line = "CONFIG FORCEIMF" Then
                                 ForceImf = True
                                 Continue While
                             End If
