@@ -224,7 +224,7 @@ Partial Public Class Main
                 Get
                     ' Tiles below ViewStart are not shown in this palette and have no
                     ' position.
-                    If Not Tile >= ViewStart Or Tile > TechnicalCount Then Return Nothing
+                    If Not Tile >= ViewStart Or Tile >= TechnicalCount Then Return Nothing
 
                     Dim Breadth As UInt16 = Width
 
