@@ -276,7 +276,7 @@ Public Class TileTweakTool
 
     Public Overrides ReadOnly Property ShortcutText() As String
         Get
-            Return IIf(SwapKeys, "~", "Esc")
+            Return If(SwapKeys, "~", "Esc")
         End Get
     End Property
 
@@ -424,7 +424,7 @@ Public Class PencilTool
 
     Public Overrides ReadOnly Property ShortcutText() As String
         Get
-            Return IIf(SwapKeys, "Esc", "~")
+            Return If(SwapKeys, "Esc", "~")
         End Get
     End Property
 
@@ -604,7 +604,7 @@ Public Class PasteTool
                 End If
             Next
             Response.ViewState.SetInfoText("Clipboard is " & Width & " by " & Height & ", containing { " & _
-                                           IIf(LayerExists(0), "background ", "") & IIf(LayerExists(1), "foreground ", "") & IIf(LayerExists(2), "infoplane ", "") & "}", False)
+                                           If(LayerExists(0), "background ", "") & If(LayerExists(1), "foreground ", "") & If(LayerExists(2), "infoplane ", "") & "}", False)
         End If
         'Need to active the preview too
 
@@ -698,7 +698,7 @@ Public Class FloodFillTool
 
         'Recursively walk out from here
         'Keep a list of filled items
-        Dim Fill As New List(Of UShort)
+        Dim Fill As New List(Of Long)
         'Keep a function which determines if a tile falls within bounds
         Dim IsInBounds As New Func(Of Integer, Integer, Boolean) _
         (Function(XPos As Integer, YPos As Integer) As Boolean
@@ -724,36 +724,42 @@ Public Class FloodFillTool
         SearchTiles(2, 0) = 0 : SearchTiles(2, 1) = -1
         SearchTiles(3, 0) = -1 : SearchTiles(3, 1) = 0
 
-        ' Walk is assigned before it is first invoked, so the lambda can call itself through the
-        ' captured variable.
+        ' Walk keeps its own stack of pending tiles rather than calling itself, so large regions
+        ' do not deepen the call stack.
         Dim Walk As New Action(Of UShort, UShort)(
-            Sub(XPos As UShort, YPos As UShort)
-                'Search out from here
-                Dim TX, TY As Integer
-                For k As Integer = 1 To SearchTiles.GetLength(0)
-                    TX = XPos + SearchTiles(k - 1, 0)
-                    TY = YPos + SearchTiles(k - 1, 1)
-                    ' Tiles are keyed as X * 256 + Y. For example, (3, 5) becomes 773, and
-                    ' decoding with \ 256 and Mod 256 gives back (3, 5). The round trip holds only
-                    ' while Y is below 256, and the key fits a UShort only while X is below 256.
-                    If IsInBounds(TX, TY) AndAlso Not Fill.Contains(CUShort((TX * CInt(256) + TY))) Then
-                        Fill.Add(CUShort((TX * CInt(256) + TY)))
-                        Walk(CUShort(TX), CUShort(TY))
-                    End If
-                Next
+            Sub(StartX As UShort, StartY As UShort)
+                Dim Pending As New Stack(Of Long)
+                Pending.Push(CLng(StartX) * 65536 + StartY)
+                Do While Pending.Count > 0
+                    Dim Cur As Long = Pending.Pop()
+                    Dim XPos As Integer = CInt(Cur \ 65536)
+                    Dim YPos As Integer = CInt(Cur Mod 65536)
+                    'Search out from here
+                    Dim TX, TY As Integer
+                    For k As Integer = 1 To SearchTiles.GetLength(0)
+                        TX = XPos + SearchTiles(k - 1, 0)
+                        TY = YPos + SearchTiles(k - 1, 1)
+                        ' Tiles are keyed as X * 65536 + Y. For example, (3, 5) becomes 196613, and
+                        ' decoding with \ 65536 and Mod 65536 gives back (3, 5).
+                        If IsInBounds(TX, TY) AndAlso Not Fill.Contains(CLng(TX) * 65536 + TY) Then
+                            Fill.Add(CLng(TX) * 65536 + TY)
+                            Pending.Push(CLng(TX) * 65536 + TY)
+                        End If
+                    Next
+                Loop
             End Sub)
 
         ' The start tile is recorded first so the walk never re-enters it.
-        Fill.Add(CUShort(X * 256 + Y)) 'Append the starting tile
+        Fill.Add(CLng(X) * 65536 + Y) 'Append the starting tile
         Walk(X, Y)
 
         For n As Integer = 0 To 2
             If FillLayers(n) Then 'This layer is filled, so go through the tiles and set it
-                For Each T As UShort In Fill
+                For Each T As Long In Fill
                     ' Every region tile is recorded, including ones already holding the selected
                     ' tile. AddModTile takes the old tile before the new one.
-                    Undo.AddModTile(CUShort(T \ 256), CUShort(T Mod 256), CByte(n), CurLevel.Data(CUShort(T \ 256), CUShort(T Mod 256), CByte(n)), Response.SelTiles(n))
-                    CurLevel.Data(CUShort(T \ 256), CUShort(T Mod 256), CByte(n)) = Response.SelTiles(n)
+                    Undo.AddModTile(CUShort(T \ 65536), CUShort(T Mod 65536), CByte(n), CurLevel.Data(CUShort(T \ 65536), CUShort(T Mod 65536), CByte(n)), Response.SelTiles(n))
+                    CurLevel.Data(CUShort(T \ 65536), CUShort(T Mod 65536), CByte(n)) = Response.SelTiles(n)
                 Next
                 Response.ViewState.MarkPlaneDirty(Response.CurLevelID, CByte(n))
             End If
