@@ -42,6 +42,8 @@ Public Class MusicMappings
                 For i As Integer = 1 To MaxInGame
                     EditSettings.LevelChunkMappings.Add(0)
                 Next
+            ElseIf EditSettings.LevelChunkMappings Is Nothing Then
+                EditSettings.LevelChunkMappings = New List(Of Integer)
             End If
         End If
         UpdateMusicList()
@@ -317,12 +319,6 @@ Public Class MusicMappings
 
     Private Sub ButtonAddSong_Click(sender As Object, e As System.EventArgs) Handles ButtonAddSong.Click
         Dim WriteChunk As Integer
-        ' Extended song space grows downward toward the AdLib range. With AdlibEnd 5, an ImfStart
-        ' of 6 means there is no slot left.
-        If EditSettings.ImfStart = 1 + DepsFile.AudioSettings.AdlibEnd Then
-            MsgBox("Out of extended song space!", MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly)
-            Return
-        End If
 
         ' The first empty slot in the game's own range is used, then the extended range searching
         ' downward. A WriteChunk of 0 means no slot was found, the same value that marks a level
@@ -346,6 +342,12 @@ Public Class MusicMappings
         Dim IsExpandingSlot As Boolean = False
         ' When no free slot exists, the slot just below the current extended start is claimed.
         If WriteChunk = 0 Then
+            ' Extended song space grows downward toward the AdLib range. With AdlibEnd 5, an ImfStart
+            ' of 6 means there is no slot left.
+            If EditSettings.ImfStart = 1 + DepsFile.AudioSettings.AdlibEnd Then
+                MsgBox("Out of extended song space!", MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly)
+                Return
+            End If
             WriteChunk = EditSettings.ImfStart - 1
             IsExpandingSlot = True
         End If
@@ -382,12 +384,12 @@ Public Class MusicMappings
 
     ' Copies the names of IMF songs out of their tag blocks and into the .adeps file
     Friend Shared Sub MigrateSongNamesToAdeps(ByVal Project As AbiatharFileConfig)
-        ' Chunk ranges come straight from the project's AudioSettings, because this runs before
-        ' the dialog's own audio load.
+        ' Chunk ranges come straight from the project's settings, with the possibly extended
+        ' ImfStart, because this runs before the dialog's own audio load.
         Dim Chunks As New FMod.GalaxyAudioChunkSettings
         With Project.AudioFiles
             With Project.AudioSettings
-                Chunks.ImfStart = .ImfStart
+                Chunks.ImfStart = Project.AudioFiles.ImfStart
                 Chunks.ImfEnd = .ImfEnd
                 Chunks.AdlibStart = .AdlibStart
                 Chunks.AdlibEnd = .AdlibEnd
