@@ -10,7 +10,7 @@ Namespace My
             End If
             If Not Global.Abiathar.Main.Levels Is Nothing Then
                 Message &= " Your levels are intact." & vbCrLf & vbCrLf & "Would you like to try to save them in their current state? Making a back-up now is strongly advisable."
-                If MsgBox(Message, MsgBoxStyle.YesNo Or MsgBoxStyle.Critical Or MsgBoxStyle.Question) = MsgBoxResult.Yes Then
+                If MsgBox(Message, MsgBoxStyle.YesNo Or MsgBoxStyle.Critical) = MsgBoxResult.Yes Then
                     Try
                         MonkeyBoy.SaveWorkingSet()
                     Catch ex As Exception
