@@ -188,6 +188,10 @@ Public Class PastePreviewRenderPlane
     Protected Overridable Sub Dispose(disposing As Boolean)
         If Not Me.disposedValue Then
             If disposing Then
+                If Me.CacheStamp IsNot Nothing Then
+                    Me.CacheStamp.Dispose()
+                    Me.CacheStamp = Nothing
+                End If
                 Me.CurLevel = Nothing
                 Me.State = Nothing
             End If
