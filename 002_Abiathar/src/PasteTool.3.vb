@@ -55,7 +55,7 @@ Public Class PasteTool
                                 ' Right-click writes 0 to every cell under the block, zero or not,
                                 ' so it still blanks in non-zero mode.
                                 Dim NewVal As System.UInt16, PrevVal As System.UInt16
-                                NewVal = IIf(RightClick, 0US, Control.CopiedBlock(I)(Xo - 1, Yo - 1))
+                                NewVal = If(RightClick, 0US, Control.CopiedBlock(I)(Xo - 1, Yo - 1))
                                 PrevVal = CurLevel.Data(CType(X + Xo - 1, System.UInt16), CType(Y + Yo - 1, System.UInt16), CByte(I))
                                 ' Tuple fields are X, Y, plane, new value, previous value, in that
                                 ' order. Unlike PencilTool, cells whose value does not change are
@@ -147,9 +147,9 @@ Public Class PasteTool
                 End If
             Next
             StateAcc.ViewState.SetInfoText("Clipboard is " & CStr(XDim) & " by " & CStr(YDim) & _
-                ", containing { " & IIf(Planes(0), "background ", "") & IIf(Planes(1), "foreground ", "") & _
-                IIf(Planes(2), "infoplane ", "") & "}" & _
-                IIf(NonzeroMode, " (non-zero paste only)", ""), False)
+                ", containing { " & If(Planes(0), "background ", "") & If(Planes(1), "foreground ", "") & _
+                If(Planes(2), "infoplane ", "") & "}" & _
+                If(NonzeroMode, " (non-zero paste only)", ""), False)
         End If
     End Sub
     Public Sub UpdateText()
