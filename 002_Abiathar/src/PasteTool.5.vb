@@ -2,7 +2,7 @@
 ''' Stamps the copied block with its top-left corner at the clicked cell, then cancels itself, so
 ''' each paste is one action.
 ''' </summary>
-Public Class PasteTool
+Partial Public Class PasteTool
     Inherits StandardAbiatharLevelTool
 
     Private Control As StandardTools
