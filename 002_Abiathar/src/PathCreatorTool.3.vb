@@ -122,10 +122,12 @@ Public Class PathCreatorTool
 
         Dim PathSegments As New List(Of Tuple(Of Point, StandardTools.ArrowDirections, Byte))
         Dim LastPoint As Point
+        Dim HasLastPoint As Boolean = False
         For Each phPoint In Points.Concat(ExtraClicks)
             ' The first point only sets the start; a single point produces no segments.
-            If LastPoint = Nothing Then
+            If Not HasLastPoint Then
                 LastPoint = New Point(phPoint \ 256, phPoint Mod 256)
+                HasLastPoint = True
                 Continue For
             End If
             Dim CurPoint = New Point(phPoint \ 256, phPoint Mod 256)
