@@ -205,6 +205,7 @@ Public Class PathCreatorTool
             Response.ViewState.SetInfoText("Pathing is disabled", False)
             Response.ViewState.SetContextHelpText("Paths cannot be plotted because this dependency does not have the path tiles configured.", False)
         Else
+            DisallowPath = False
             Response.ViewState.SetContextHelpText("Click a point on the path to start defining it.", False)
             InitSelectPlane(SelPlaneType.MultiPointSelect, Response)
             RenderPoints = New List(Of Point)
