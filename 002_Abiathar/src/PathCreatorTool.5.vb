@@ -155,6 +155,7 @@ Public Class PathCreatorTool
             Response.ViewState.SetInfoText("Pathing is disabled")
             Response.ViewState.SetContextHelpText("Paths cannot be plotted because this dependency does not have the path tiles configured.")
         Else
+            DisallowPath = False
             Response.ViewState.SetContextHelpText("Click a point on the path to start defining it.")
             InitSelectPlane(SelPlaneType.MultiPointSelect, Response)
             ' RenderPoints becomes the selection plane's point set, and each non-closing click
