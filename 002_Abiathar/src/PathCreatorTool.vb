@@ -145,11 +145,12 @@ Partial Public Class PathCreatorTool
 
         Dim LinearDirs As New List(Of Tuple(Of Point, StandardTools.ArrowDirections, Byte))
 
-        Dim P1 As New Point, P2 As Point
+        Dim P1 As New Point, P2 As Point, HasP1 As Boolean
         ' Each pair of consecutive points forms one segment. P2 becomes the next segment's P1.
         For Each Click In Points.Concat(ExtraClicks)
-            If P1 = Nothing Then
+            If Not HasP1 Then
                 P1 = New Point(Click >> 8, Click Mod 256)
+                HasP1 = True
                 Continue For
             Else
                 P2 = New Point(Click >> 8, Click Mod 256)
