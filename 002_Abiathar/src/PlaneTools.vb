@@ -160,7 +160,7 @@ Public Class LevelInspectorTool
                     End If
                 End If
 
-                Dim Sprite = Help.Config(Response).InfoplaneInspector.GetEntry(info)
+                Dim Sprite = If(Help.Config(Response).InfoplaneInspector Is Nothing, Nothing, Help.Config(Response).InfoplaneInspector.GetEntry(info))
                 If Sprite IsNot Nothing Then
                     If Sprite.Data.IsKeen Then
                         ' This is added once for each extra Keen, so three Keens give two
@@ -239,8 +239,8 @@ Public Class LevelInspectorTool
         If Not (WidthTooSmall Or HeightTooSmall) Then
             Dim DoubleBreak As Boolean = False
             Dim AnimationMoreThan24 As Boolean = False
-            For y As Integer = 1 To Level.Height - 17
-                For x As Integer = 1 To Level.Width - 24
+            For y As Integer = 1 To Level.Height - 16
+                For x As Integer = 1 To Level.Width - 23
                     Dim ScreenAnimTiles As Integer = 0
                     ' Distinct tiles are counted per plane, so one tile number animating in both
                     ' planes counts twice.
@@ -262,11 +262,11 @@ Public Class LevelInspectorTool
                     ' Over 36 is fatal and ends the whole scan through DoubleBreak. Over 24 is
                     ' warned only for the first window that exceeds it.
                     If ScreenAnimTiles > 36 Then
-                        FatalProblems.Add("Too many tiles animate in [" & PointString(x, y) & ", " & PointString(x + 23, y + 17) & "]")
+                        FatalProblems.Add("Too many tiles animate in [" & PointString(x, y) & ", " & PointString(x + 23, y + 16) & "]")
                         DoubleBreak = True
                         Exit For
                     ElseIf ScreenAnimTiles > 24 AndAlso Not AnimationMoreThan24 Then
-                        Problems.Add("Many tiles animate in [" & PointString(x, y) & ", " & PointString(x + 23, y + 17) & "]")
+                        Problems.Add("Many tiles animate in [" & PointString(x, y) & ", " & PointString(x + 23, y + 16) & "]")
                         AnimationMoreThan24 = True
                     End If
                 Next
@@ -382,7 +382,7 @@ Public Class PointCounterTool
         For y As Integer = 1 To Level.Height
             For x As Integer = 1 To Level.Width
                 Dim info As UInt16 = Level.Data(x - 1, y - 1, 2)
-                Dim sprite = Help.Config(Response).InfoplaneInspector.GetEntry(info)
+                Dim sprite = If(Help.Config(Response).InfoplaneInspector Is Nothing, Nothing, Help.Config(Response).InfoplaneInspector.GetEntry(info))
                 SingleCall(sprite)
 
                 Dim tile As UInt16 = Level.Data(x - 1, y - 1, 1)
