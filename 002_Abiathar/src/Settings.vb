@@ -154,7 +154,7 @@ Public Class Settings
         Config.DefaultView.AssimilateInfoplane = DfAssimilateInfo.Checked
         Config.DefaultView.AutoToolCancel = DfAutoCancel.Checked
         Config.DefaultView.HighSpeedMode = DfHighSpeed.Checked
-        Config.DefaultView.Zoom = DfZoom.SelectedItem
+        If DfZoom.SelectedItem IsNot Nothing Then Config.DefaultView.Zoom = DfZoom.SelectedItem
 
         Config.OpaquePastePreview = VsSolidPreview.Checked
         Config.FindHighlightTranslucent = VsFindFullTile.Checked
