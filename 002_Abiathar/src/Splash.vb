@@ -16,6 +16,10 @@ Public Class Splash
     ''' </summary>
     Public Shared IsPEOS As Boolean
     ''' <summary>
+    ''' The tagline font most recently created by the load routine, if any.
+    ''' </summary>
+    Private tagFont As Font
+    ''' <summary>
     ''' Pressing F reruns the whole load routine, flag checks included, and so picks a fresh
     ''' tagline.
     ''' </summary>
@@ -150,7 +154,10 @@ Public Class Splash
         If display.Contains("|B|") Then styl += FontStyle.Bold
         ' The font is rebuilt on every call from the current family and size. This way a bold
         ' tagline from an earlier F press does not carry over to a regular one.
-        Exclamation.Font = New Font(Exclamation.Font.FontFamily, Exclamation.Font.SizeInPoints, styl)
+        Dim oldFont As Font = tagFont
+        tagFont = New Font(Exclamation.Font.FontFamily, Exclamation.Font.SizeInPoints, styl)
+        Exclamation.Font = tagFont
+        If oldFont IsNot Nothing Then oldFont.Dispose()
         ' Replace strips every occurrence of the marker, matching the Contains test that looks
         ' anywhere in the string.
         Exclamation.Text = display.Replace("|B|", "")
