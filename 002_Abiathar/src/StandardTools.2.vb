@@ -118,9 +118,9 @@ Public Class FloodFillTool
 
         Dim Undo As New TileUndo(Response.CurLevelID)
 
-        ' Cells are packed as X * 256 + Y and decoded with \ 256 and Mod 256. For example, (3, 5)
-        ' becomes 773. Decoding gives the same cell back only when X and Y are below 256.
-        Dim Filling As New List(Of UShort)
+        ' Cells are packed as X * 65536 + Y in a Long and decoded with \ 65536 and Mod 65536. For
+        ' example, (3, 5) becomes 196613. Decoding gives the same cell back for any UShort X and Y.
+        Dim Filling As New List(Of Long)
         ' Cells outside the level never join. If no plane is bounded, every in-range cell passes
         ' and the region is the whole level.
         Dim CanFill As Func(Of Integer, Integer, Boolean) = _
@@ -136,28 +136,35 @@ Public Class FloodFillTool
         Dim CheckLeft As Action(Of UInt16, UInt16)
         ' Offsets go down, right, up and left only, so regions do not connect through diagonals.
         Dim AdjArray = New Short(,) {{0, 1}, {1, 0}, {0, -1}, {-1, 0}}
-        ' This is a depth-first recursion, so its depth grows with the number of filled cells. A
-        ' cell is added to Filling before its neighbours are visited, so each cell is entered
-        ' once.
+        ' This search keeps its own stack of cells still to visit, so the call depth does not
+        ' grow with the region. A cell is added to Filling before it is pushed, so each cell is
+        ' entered once.
         CheckLeft = _
             Sub(XPos As UInt16, YPos As UInt16)
-                For I As Integer = 1 To AdjArray.GetLength(0)
-                    ' X2 and Y2 are Integer, so a step off the left or top edge gives -1, which
-                    ' CanFill rejects before it is packed.
-                    Dim X2 = XPos + AdjArray(I - 1, 0)
-                    Dim Y2 = YPos + AdjArray(I - 1, 1)
-                    If CanFill(X2, Y2) Then
-                        If Not Filling.Contains(X2 * 256 + Y2) Then
-                            Filling.Add(X2 * 256 + Y2)
-                            CheckLeft(X2, Y2)
+                Dim Pending As New Stack(Of Long)
+                Pending.Push(CLng(XPos) * 65536 + YPos)
+                While Pending.Count > 0
+                    Dim Cur As Long = Pending.Pop()
+                    Dim CX As Integer = CInt(Cur \ 65536)
+                    Dim CY As Integer = CInt(Cur Mod 65536)
+                    For I As Integer = 1 To AdjArray.GetLength(0)
+                        ' X2 and Y2 are Integer, so a step off the left or top edge gives -1, which
+                        ' CanFill rejects before it is packed.
+                        Dim X2 = CX + AdjArray(I - 1, 0)
+                        Dim Y2 = CY + AdjArray(I - 1, 1)
+                        If CanFill(X2, Y2) Then
+                            If Not Filling.Contains(CLng(X2) * 65536 + Y2) Then
+                                Filling.Add(CLng(X2) * 65536 + Y2)
+                                Pending.Push(CLng(X2) * 65536 + Y2)
+                            End If
                         End If
-                    End If
-                Next
+                    Next
+                End While
             End Sub
 
         ' The seed always matches Original on every bound plane, so it is always part of the
         ' region.
-        Filling.Add(X * 256 + Y)
+        Filling.Add(CLng(X) * 65536 + Y)
         CheckLeft(X, Y)
 
         For I As Integer = 0 To 2
@@ -166,10 +173,10 @@ Public Class FloodFillTool
                 For Each UXY In Filling
                     ' The old value is read before the overwrite so that the undo step and the
                     ' dirty mark both get the old and new tiles.
-                    Dim CurData = CurLevel.Data(UXY \ 256, UXY Mod 256, I)
-                    Undo.AddModTile(UXY \ 256, UXY Mod 256, I, CurData, Tile)
-                    CurLevel.Data(UXY \ 256, UXY Mod 256, I) = Tile
-                    Response.ViewState.MarkTileDirty(Response.CurLevelID, I, UXY \ 256, UXY Mod 256, Tile, CurData)
+                    Dim CurData = CurLevel.Data(UXY \ 65536, UXY Mod 65536, I)
+                    Undo.AddModTile(UXY \ 65536, UXY Mod 65536, I, CurData, Tile)
+                    CurLevel.Data(UXY \ 65536, UXY Mod 65536, I) = Tile
+                    Response.ViewState.MarkTileDirty(Response.CurLevelID, I, UXY \ 65536, UXY Mod 65536, Tile, CurData)
                 Next
             End If
         Next

@@ -122,6 +122,12 @@ Public Class ToolTests
             Assert.Equal({9, 50, 9, 43, 44, 45}, Row(4))
             Editor.UndoToolStripMenuItem.PerformClick()
             Assert.Equal({50, 50, 50, 33, 34, 35}, Row(3))
+            ' A level wider than 255 tiles is filled to its last column
+            Main.Levels.Levels.Add(1, New GalaxyLevel(257, 2))
+            Main.SetCurLevel(1)
+            Use(Of FloodFillTool)()
+            Click(0, 0)
+            Assert.Equal(9, CInt(Main.CurLevel.Data(256, 1, 0)))
         Finally
             Finish()
         End Try
