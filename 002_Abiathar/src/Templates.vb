@@ -17,6 +17,7 @@ Public Class Templates
             ' If loading fails, an empty config replaces the partly loaded one, and Done will then
             ' save it over defaults.aconf.
             ProfConf = New AbiatharProfilesConfig()
+            MsgBox("Failed to load defaults.aconf! Clicking Done will replace it with the templates shown here.", MsgBoxStyle.Exclamation)
         End Try
 
         ' Add Current needs an open project to take settings from.
