@@ -28,6 +28,7 @@ Public Class TileRenderPlane
     Public Sub DrawTiles(Optional ByVal Redraw As Boolean = False)
         'I'm going to do this by manually copying the BMPs 
 
+        If StaticImage IsNot Nothing Then StaticImage.Dispose()
         StaticImage = New Bitmap(Level.Width * 16, Level.Height * 16, PixelFormat.Format32bppPArgb)
         Dim TargetData As BitmapData = StaticImage.LockBits(New Rectangle(0, 0, StaticImage.Width, StaticImage.Height), ImageLockMode.WriteOnly, PixelFormat.Format32bppPArgb)
         ' The buffer starts zeroed. In premultiplied ARGB zero is fully transparent, so tiles that
@@ -83,7 +84,7 @@ Public Class TileRenderPlane
             ' transparent.
             If NewDraw Then
                 Dim NImg As Bitmap = ViewState.GetTileImage(Plane, NewTile)
-                Dim NSrc As BitmapData = NImg.LockBits(New Rectangle(0, 0, 16, 16), ImageLockMode.ReadOnly, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
+                Dim NSrc As BitmapData = NImg.LockBits(New Rectangle(0, 0, 16, 16), ImageLockMode.ReadOnly, System.Drawing.Imaging.PixelFormat.Format32bppPArgb)
                 Marshal.Copy(NSrc.Scan0, CopyFrom, 0, NSrc.Stride * NSrc.Height)
                 NImg.UnlockBits(NSrc)
             End If
