@@ -46,6 +46,7 @@ Partial Public Class TliModifyTlstool
         If StateAcc.TileinfoAccessor.EditableTileinfo Then
             Select Case KeyObj
                 Case Keys.C
+                    SetActiveTile(CurTilePos.X, CurTilePos.Y)
                     CopiedProps = GetCurProp()
                     CurMode = Mode.Paste
                 Case Keys.L
@@ -398,7 +399,7 @@ Partial Public Class TliModifyTlstool
                 If Not NewProp = GetCurProp() Then
                     Dim PropChange As TileinfoUndo
                     If Not CurPalette.ID = Tileset.Background Then
-                        PropertyRenderPlane.DeleteCacheOverlay(NewProp)
+                        PropertyRenderPlane.DeleteCacheOverlay(CurTile)
                         PropChange = New TileinfoUndo(True, StateAcc.TileinfoAccessor.ForegroundTileProp(CurTile), NewProp, CurTile,
                                                         "Update foreground tile " & CStr(CurTile) & " properties")
                         StateAcc.TileinfoAccessor.ForegroundTileProp(CurTile) = NewProp
@@ -445,7 +446,8 @@ Partial Public Class TliModifyTlstool
         ShowSelectPlane(AnimOffset <> 0 And Not NoHighlight)
 
         If Not AnimOffset = 0 Then
-            Dim TargetPos As Point? = CurPalette.TilePos(CUShort(CurTile + AnimOffset))
+            Dim AnimTarget As Integer = CInt(CurTile) + AnimOffset
+            Dim TargetPos As Point? = If(AnimTarget < 0, CType(Nothing, Point?), CurPalette.TilePos(CUShort(AnimTarget)))
             ' A target with no position in this palette leaves nothing highlighted.
             If Not TargetPos Is Nothing Then
                 SelectPlane.Rectangle = New Rectangle(TargetPos.Value, New Size(1, 1))
