@@ -251,7 +251,7 @@ Public Class TliModifyTlstool
         If Not NoUpdate AndAlso Me.StateAcc.TileinfoAccessor.EditableTileinfo AndAlso CurProp <> Me.GetCurProp() Then
             Dim Undo As TileinfoUndo
             If Me.CurPalette.ID <> Tileset.Background Then
-                PropertyRenderPlane.DeleteCacheOverlay(CurProp)
+                PropertyRenderPlane.DeleteCacheOverlay(Me.CurTile)
                 Undo = New TileinfoUndo(True, Me.StateAcc.TileinfoAccessor.ForegroundTileProp(Me.CurTile), CurProp, Me.CurTile, "Update foreground tile " & Me.CurTile & " properties")
                 Me.StateAcc.TileinfoAccessor.ForegroundTileProp(Me.CurTile) = CurProp
                 Me.StateAcc.NotifyTileinfoChange(AbiatharTileLayers.ForegroundLayer)
