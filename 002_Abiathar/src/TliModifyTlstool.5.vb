@@ -252,7 +252,7 @@ Public Class TliModifyTlstool
                     End If
 
                     ' let's reset the current property to prevent later madness
-                    SetActiveTile(X, Y)
+                    SetActiveTile(X, Y, PasteID = CurTile)
 
                     Response.PushUndoStack(UndoCommand)
                     Response.MarkChangesMade()
@@ -291,7 +291,7 @@ Public Class TliModifyTlstool
                 Dim UndoCommand As TileinfoUndo
                 If CurPalette.ID <> Interop.Tileset.Background Then
                     ' ok, foreground tile
-                    PropertyRenderPlane.DeleteCacheOverlay(NewFinal)
+                    PropertyRenderPlane.DeleteCacheOverlay(CurTile)
 
                     UndoCommand = _
                         New TileinfoUndo(True, StateAcc.TileinfoAccessor.ForegroundTileProp(CurTile), NewFinal, _
