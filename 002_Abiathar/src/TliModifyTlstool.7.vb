@@ -68,6 +68,7 @@ Public Class TliModifyTlstool
             Case Mode.Scan
                 SetActiveTile(X, Y)
             Case Mode.Paste
+                If CurPalette.TileIDAt(X, Y) Is Nothing Then Exit Sub
                 Dim Tile As UShort = CurPalette.TileIDAt(X, Y)
                 Dim Undoer As TileinfoUndo
                 If CurPalette.ID <> Tileset.Background Then
@@ -97,6 +98,7 @@ Public Class TliModifyTlstool
                 Response.PushUndoStack(Undoer)
                 Response.MarkChangesMade()
             Case Mode.Link
+                If CurPalette.TileIDAt(X, Y) Is Nothing Then Exit Sub
                 Dim Tile As UShort = CUShort(CurPalette.TileIDAt(CUShort(CurTilePos.X), CUShort(CurTilePos.Y)))
                 Dim TileB As UShort = CurPalette.TileIDAt(X, Y)
                 ' Offset from the active tile to the clicked one; source 100 and target 103 give
@@ -142,7 +144,7 @@ Public Class TliModifyTlstool
                 Dim NewProp As ULong = TileProperty.Final()
                 Dim Undoer As TileinfoUndo
                 If CurPalette.ID <> Tileset.Background Then
-                    PropertyRenderPlane.DeleteCacheOverlay(NewProp)
+                    PropertyRenderPlane.DeleteCacheOverlay(CurTile)
                     Undoer = New TileinfoUndo(True, StateAcc.TileinfoAccessor.ForegroundTileProp(CurTile), NewProp, CurTile)
                     StateAcc.TileinfoAccessor.ForegroundTileProp(CurTile) = NewProp
                     StateAcc.NotifyTileinfoChange(Tileset.MainLeft)
