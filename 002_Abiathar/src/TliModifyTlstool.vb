@@ -215,7 +215,7 @@ Partial Public Class TliModifyTlstool
             If CurProp <> GetCurProp() Then
                 Dim NewUndo As TileinfoUndo
                 If CurPalette.Id <> Interop.Tileset.Background Then
-                    PropertyRenderPlane.DeleteCacheOverlay(CurProp)
+                    PropertyRenderPlane.DeleteCacheOverlay(CurTile)
                     NewUndo = New TileinfoUndo(True, StateAcc.TileinfoAccessor.ForegroundTileProp(CurTile), CurProp, CurTile, "Update foreground tile " & CType(CurTile, UInteger) & " properties")
                     StateAcc.TileinfoAccessor.ForegroundTileProp(CurTile) = CurProp
                     StateAcc.NotifyTileinfoChange(Interop.Tileset.Foreground)
