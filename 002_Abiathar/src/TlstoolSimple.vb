@@ -151,7 +151,9 @@ Partial Public Class TliModifyTlstool : Inherits StandardAbiatharTilesetTool
             Case Mode.Scan
                 SetActiveTile(X, Y, False, False)
             Case Mode.Paste
-                Dim ID As UShort = CurPalette.TileIDAt(X, Y)
+                Dim ClickedID As UShort? = CurPalette.TileIDAt(X, Y)
+                If ClickedID Is Nothing Then Exit Sub
+                Dim ID As UShort = ClickedID.Value
                 Dim Change As TileinfoUndo
                 If CurPalette.ID <> Tileset.Background Then
                     ' The cached overlay for this tile is dropped because its properties are about
@@ -178,7 +180,9 @@ Partial Public Class TliModifyTlstool : Inherits StandardAbiatharTilesetTool
                 Response.MarkChangesMade()
             Case Mode.Link
                 Dim ActiveID As UShort = CurPalette.TileIDAt(CurTilePos.X, CurTilePos.Y)
-                Dim TargetID As UShort = CurPalette.TileIDAt(X, Y)
+                Dim ClickedTarget As UShort? = CurPalette.TileIDAt(X, Y)
+                If ClickedTarget Is Nothing Then Exit Sub
+                Dim TargetID As UShort = ClickedTarget.Value
                 ' The offset is the target ID minus the active ID: linking tile 100 to tile 90
                 ' gives -10. Only -127 to 127 is accepted, and anything outside that range changes
                 ' nothing.
