@@ -1,13 +1,21 @@
 Public Class Wait
 
+    Private Shared OperationError As Exception
+
     ''' <summary>
     ''' Blocks until the action ends: the worker runs it off the UI thread, and its completion
     ''' closes this dialog.
     ''' </summary>
     Public Shared Sub DoOperation(ByVal Text As String, ByVal Operation As Action)
+        OperationError = Nothing
         My.Forms.Wait.Operation.Text = Text & "..."
         My.Forms.Wait.Worker.RunWorkerAsync(Operation)
         My.Forms.Wait.ShowDialog()
+        If OperationError IsNot Nothing Then
+            Dim err As Exception = OperationError
+            OperationError = Nothing
+            Throw err
+        End If
     End Sub
 
     Private Sub Worker_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles Worker.DoWork
@@ -15,6 +23,7 @@ Public Class Wait
     End Sub
 
     Private Sub Worker_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles Worker.RunWorkerCompleted
+        OperationError = e.Error
         Close()
     End Sub
 End Class
