@@ -368,6 +368,7 @@ Public Class TliModifyTlstool
                 SetActiveTile(X, Y, False, False)
 
             Case Mode.Paste
+                If CurPalette.TileIDAt(X, Y) Is Nothing Then Exit Sub
                 Dim TargetTile As UShort = CUShort(CurPalette.TileIDAt(X, Y))
                 Dim Undoable As TileinfoUndo
                 If CurPalette.ID <> Tileset.Background Then
@@ -410,6 +411,7 @@ Public Class TliModifyTlstool
                 Response.MarkChangesMade()
 
             Case Mode.Link
+                If CurPalette.TileIDAt(X, Y) Is Nothing Then Exit Sub
                 Dim SourceTile As UShort = CUShort(CurPalette.TileIDAt(CUShort(CurTilePos.X), CUShort(CurTilePos.Y)))
                 Dim DestTile As UShort = CUShort(CurPalette.TileIDAt(X, Y))
                 ' Offset is relative to the source tile: linking tile 100 to tile 90 stores
