@@ -42,7 +42,7 @@ Public Class FloodFillTool
             Next
 
             'Set up library variables.
-            Dim Flood As New TileUndo(Response.CurLevelID), FillCoords As New List(Of UShort), Search As New List(Of UShort), Searched As New List(Of UShort)
+            Dim Flood As New TileUndo(Response.CurLevelID), FillCoords As New List(Of Long), Search As New List(Of Long), Searched As New List(Of Long)
             ' Tiles outside the level never join the region. With no bound planes set, every tile
             ' inside the level passes.
             Dim BoundTest As Func(Of Integer, Integer, Boolean) = _
@@ -70,18 +70,18 @@ Public Class FloodFillTool
             Dim Step_(,) As Short = {{0, 1}, {1, 0}, {0, -1}, {-1, 0}}
 
             'Set the starting flood-point
-            Search.Add(CUShort(X * 256 + Y))
+            Search.Add(CLng(X) * 65536 + Y)
 
             'While something has been left to check on the search list, proceed.
             While Search.Count <> 0
                 'Copy search list and clear it so we can find the next round of toasties
-                Dim CheckThese As List(Of UShort) = New List(Of UShort)(Search)
+                Dim CheckThese As List(Of Long) = New List(Of Long)(Search)
                 ' Works in breadth-first rounds: each pass takes the current frontier and builds
                 ' the next one.
                 Search.Clear()
 
                 'Iterate check array
-                For Each Point As UShort In CheckThese
+                For Each Point As Long In CheckThese
                     'Test that we haven't already searched that one
                     If Searched.Contains(Point) = False Then
                         'We haven't. Add it to the list of places we've been and find its coordinates.
@@ -89,10 +89,9 @@ Public Class FloodFillTool
                         ' Searched makes sure each packed point is tested at most once, which is
                         ' what ends the loop.
                         Dim CheckX, CheckY As Integer
-                        ' Points are packed as X*256+Y, so 773 decodes to X = 3, Y = 5. This needs
-                        ' level coordinates below 256.
-                        CheckX = CInt(Point >> 8)
-                        CheckY = Point Mod 256
+                        ' Points are packed as X*65536+Y, so 196613 decodes to X = 3, Y = 5.
+                        CheckX = CInt(Point >> 16)
+                        CheckY = CInt(Point Mod 65536)
 
                         'Is it a valid fill point?
                         If BoundTest(CheckX, CheckY) = True And FillCoords.Contains(Point) = False Then
@@ -102,17 +101,17 @@ Public Class FloodFillTool
                             ' Only the four orthogonal neighbours are queued, so diagonal contact
                             ' does not join regions.
                             For I As Integer = 0 To 3
-                                Dim NewX As Integer, NewY As Integer, NewPoint As Integer
+                                Dim NewX As Integer, NewY As Integer, NewPoint As Long
                                 NewX = CheckX + Step_(I, 0)
                                 NewY = CheckY + Step_(I, 1)
 
-                                NewPoint = NewX * 256 + NewY
-                                ' Negative packed values, such as a step left from X = 0, would
-                                ' fail CUShort, so they are dropped. Other points outside the
+                                NewPoint = CLng(NewX) * 65536 + NewY
+                                ' Negative packed values, such as a step left from X = 0, are
+                                ' dropped. Other points outside the
                                 ' level are rejected by BoundTest when they are checked.
                                 If NewPoint >= 0 Then
-                                    If Search.Contains(CUShort(NewPoint)) = False Then
-                                        Search.Add(CUShort(NewPoint))
+                                    If Search.Contains(NewPoint) = False Then
+                                        Search.Add(NewPoint)
                                     End If
                                 End If
                             Next
@@ -128,13 +127,13 @@ Public Class FloodFillTool
                 ' Planes with fill turned off keep their tiles, even if they were used to bound
                 ' the region.
                 If FillLayers(I) Then
-                    For Each Coord As UShort In FillCoords
-                        'I use UShort as a cheap hash fxn. Really, the X and Y values are Dim X As Byte = CType(Decimated >> 8, Byte)
-                        'for X and Dim Y As Byte = CType(Decimated Mod 256, Byte) for Y
-                        Dim OldTile As UShort = CurLevel.Data(CType(Coord >> 8, UShort), CType(Coord Mod 256, UShort), I)
-                        Flood.AddModTile(CType(Coord >> 8, UShort), CType(Coord Mod 256, UShort), CType(I, Byte), OldTile, Pencil)
-                        CurLevel.Data(CType(Coord >> 8, UShort), CType(Coord Mod 256, UShort), I) = Pencil
-                        Response.ViewState.MarkTileDirty(Response.CurLevelID, I, CType(Coord >> 8, UShort), CType(Coord Mod 256, UShort), Pencil, OldTile)
+                    For Each Coord As Long In FillCoords
+                        'I use Long as a cheap hash fxn. Really, the X and Y values are Coord >> 16
+                        'for X and Coord Mod 65536 for Y
+                        Dim OldTile As UShort = CurLevel.Data(CType(Coord >> 16, UShort), CType(Coord Mod 65536, UShort), I)
+                        Flood.AddModTile(CType(Coord >> 16, UShort), CType(Coord Mod 65536, UShort), CType(I, Byte), OldTile, Pencil)
+                        CurLevel.Data(CType(Coord >> 16, UShort), CType(Coord Mod 65536, UShort), I) = Pencil
+                        Response.ViewState.MarkTileDirty(Response.CurLevelID, I, CType(Coord >> 16, UShort), CType(Coord Mod 65536, UShort), Pencil, OldTile)
                     Next
                 End If
             Next
