@@ -139,7 +139,7 @@ Public Class Templates
     End Sub
 
     Private Sub ButtonReset_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonReset.Click
-        If MsgBox("Are you sure you want to reset defaults.aconf?", MsgBoxStyle.Question Or MsgBoxStyle.Critical Or MsgBoxStyle.YesNo) = MsgBoxResult.No Then Exit Sub
+        If MsgBox("Are you sure you want to reset defaults.aconf?", MsgBoxStyle.Critical Or MsgBoxStyle.YesNo) = MsgBoxResult.No Then Exit Sub
 
         ' This only resets the list in memory. The file changes only when Done is clicked.
         ProfConf = New AbiatharProfilesConfig
