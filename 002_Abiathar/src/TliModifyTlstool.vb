@@ -188,7 +188,8 @@ Partial Public Class TliModifyTlstool
                         Response.TileinfoAccessor.BackgroundTileProp(CurTile) = CopiedProps
                         Response.NotifyTileinfoChange(Interop.Tileset.Background)
                     End If
-                    SetActiveTile(X, Y)
+                    ' Pasted onto the active tile, the sheet still holds its old value, which is not written back
+                    SetActiveTile(X, Y, CurTile = Me.CurTile)
                     Response.PushUndoStack(NewUndo)
                     Response.MarkChangesMade()
             End Select
@@ -279,8 +280,8 @@ Partial Public Class TliModifyTlstool
                 Case Keys.X
                     CurMode = Mode.Scan
                 Case Keys.C
-                    ' Copies the stored value, so dialog edits that have not been written back are
-                    ' not included.
+                    ' Dialog edits are written back first, so the copy holds them.
+                    SetActiveTile(CurTilePos.X, CurTilePos.Y)
                     CopiedProps = GetCurProp()
                     CurMode = Mode.Paste
                 Case Keys.L

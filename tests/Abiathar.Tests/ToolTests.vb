@@ -225,6 +225,11 @@ Public Class ToolTests
             Assert.Equal(109, CInt(Main.SelTile(1)))
             Editor.UndoToolStripMenuItem.PerformClick()
             Assert.False(Main.TileInfo.ForeTiles(108).IsForeground)
+            ' The copy key takes the sheet's edit of the active tile 109 to the tile pasted on
+            Window.CheckFore.Checked = True
+            Main.CurTileTool.KeyPress(Keys.C, False, False, False, Main.WireupStateWrapper)
+            Main.CurTileTool.TileClick(2, 0, False, Main.WireupStateWrapper)
+            Assert.True(Main.TileInfo.ForeTiles(110).IsForeground)
         Finally
             Finish()
         End Try
