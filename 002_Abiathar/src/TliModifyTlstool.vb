@@ -255,7 +255,7 @@ Partial Public Class TliModifyTlstool
         If CurAnim <> 0 Then
             ' The target is the tile plus its offset. For example, tile 100 with offset -3 gives
             ' 97. A target with no palette position clears the rectangle.
-            Dim AnimPos As Nullable(Of Point) = CurPalette.TilePos(CurTile + CurAnim)
+            Dim AnimPos As Nullable(Of Point) = If(CurTile + CurAnim < 0, Nothing, CurPalette.TilePos(CurTile + CurAnim))
             If AnimPos.HasValue Then
                 SelectPlane.Rectangle = New Rectangle(AnimPos.Value, New Size(1, 1))
             Else
