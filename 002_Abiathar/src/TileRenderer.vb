@@ -70,7 +70,6 @@ Public Class TileRenderPlane
         ' An unchanged tile never needs a repaint, so it reports False.
         If OldTile = NewTile Then Return False
 
-        UpdateTile = True Or False
         Dim NewDraw As Boolean = ShouldDrawTile(NewTile)
         Dim OldDraw As Boolean = ShouldDrawTile(OldTile)
         ' If neither tile is drawn, the cell was transparent and stays transparent, so nothing is
