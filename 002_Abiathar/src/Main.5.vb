@@ -284,9 +284,9 @@ Partial Public Class Main
                     ' With dragging turned off, no translation is reported, whatever mode is
                     ' stored. Tile tools and other tools keep separate modes.
                     If Not GeneralConfig.UseDrag Then Return False
-                    Dim ActivityTracker As ClickDragTranslationMode = If(TileTool,
+                    Dim Mode As ClickDragTranslationMode = If(TileTool,
                         DragClickTileMode, DragClickMode)
-                    Return ActivityTracker <> ClickDragTranslationMode.Deactivated
+                    Return Mode <> ClickDragTranslationMode.Deactivated
                 End Get
             End Property
 

@@ -133,13 +133,13 @@ Public Class FloodFillTool
                 Next
                 Return True
             End Function
-        Dim CheckLeft As Action(Of UInt16, UInt16)
+        Dim FillFrom As Action(Of UInt16, UInt16)
         ' Offsets go down, right, up and left only, so regions do not connect through diagonals.
         Dim AdjArray = New Short(,) {{0, 1}, {1, 0}, {0, -1}, {-1, 0}}
         ' This search keeps its own stack of cells still to visit, so the call depth does not
         ' grow with the region. A cell is added to Filling before it is pushed, so each cell is
         ' entered once.
-        CheckLeft = _
+        FillFrom = _
             Sub(XPos As UInt16, YPos As UInt16)
                 Dim Pending As New Stack(Of Long)
                 Pending.Push(CLng(XPos) * 65536 + YPos)
@@ -165,7 +165,7 @@ Public Class FloodFillTool
         ' The seed always matches Original on every bound plane, so it is always part of the
         ' region.
         Filling.Add(CLng(X) * 65536 + Y)
-        CheckLeft(X, Y)
+        FillFrom(X, Y)
 
         For I As Integer = 0 To 2
             Dim Tile = Response.SelTiles(I)
