@@ -39,9 +39,8 @@ Partial Public Class Main
             Wait.DoOperation("Configuring BCD store", AddressOf Installer.RunBcdConfig)
             Wait.DoOperation("Writing AbiatharOS install flag", AddressOf Installer.CreateInstallFlag)
 
-            Dim frdo = MsgBox("Installation complete. Restart now?", MsgBoxStyle.Information Or MsgBoxStyle.YesNo)
             ' End stops the process at once without closing forms.
-            If frdo = MsgBoxResult.Yes Then
+            If MsgBox("Installation complete. Restart now?", MsgBoxStyle.Information Or MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 End
             End If
         End If
