@@ -149,14 +149,13 @@ Public Class FloodFillTool
                     Dim CY As Integer = CInt(Cur Mod 65536)
                     For I As Integer = 1 To AdjArray.GetLength(0)
                         ' X2 and Y2 are Integer, so a step off the left or top edge gives -1, which
-                        ' CanFill rejects before it is packed.
+                        ' CanFill rejects, so it never joins Filling.
                         Dim X2 = CX + AdjArray(I - 1, 0)
                         Dim Y2 = CY + AdjArray(I - 1, 1)
-                        If CanFill(X2, Y2) Then
-                            If Not Filling.Contains(CLng(X2) * 65536 + Y2) Then
-                                Filling.Add(CLng(X2) * 65536 + Y2)
-                                Pending.Push(CLng(X2) * 65536 + Y2)
-                            End If
+                        Dim Key As Long = CLng(X2) * 65536 + Y2
+                        If CanFill(X2, Y2) AndAlso Not Filling.Contains(Key) Then
+                            Filling.Add(Key)
+                            Pending.Push(Key)
                         End If
                     Next
                 End While

@@ -11,11 +11,7 @@ Public Class Wait
         My.Forms.Wait.Operation.Text = Text & "..."
         My.Forms.Wait.Worker.RunWorkerAsync(Operation)
         My.Forms.Wait.ShowDialog()
-        If OperationError IsNot Nothing Then
-            Dim err As Exception = OperationError
-            OperationError = Nothing
-            Throw err
-        End If
+        If OperationError IsNot Nothing Then Throw OperationError
     End Sub
 
     Private Sub Worker_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles Worker.DoWork
