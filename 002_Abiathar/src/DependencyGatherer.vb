@@ -109,11 +109,8 @@ Public Class DependencyGatherer
             fbd.SelectedPath = ""
         End Try
         fbd.Description = "Select the folder containing game graphics and maps"
-        fbd.ShowDialog() ' Shows the FolderBrowserDialog.
-
-        ' The dialog result is not checked, and after Cancel SelectedPath keeps the path it
-        ' started with.
-        If fbd.SelectedPath = "" Then
+        ' Cancel leaves the folder as it was, even one that does not exist.
+        If fbd.ShowDialog() = DialogResult.Cancel OrElse fbd.SelectedPath = "" Then ' Shows the FolderBrowserDialog.
             Return
         End If
 
@@ -256,7 +253,7 @@ Public Class DependencyGatherer
             If fPair.Item2.Enabled Then
                 ' Names are tried in reverse, and every match overwrites the text, so the earliest
                 ' listed name that exists wins. If none match, the current text stays.
-                For Each Fname In DefaultResxLookup.FileNameOptionSet(ProfConf.Profiles(ComboEpisode.SelectedIndex)).Names(fPair.Item1).AsEnumerable.Reverse
+                For Each Fname In If(DefaultResxLookup.FileNameOptionSet(ProfConf.Profiles(ComboEpisode.SelectedIndex)).Names(fPair.Item1), New List(Of String)).AsEnumerable.Reverse
                     Dim AFiles As FileInfo() = SearchDir.GetFiles(Fname, SearchOption.TopDirectoryOnly)
                     If AFiles.Count > 0 Then
                         fPair.Item2.Text = Fname

@@ -53,6 +53,11 @@ Public Class ProjectTests
         Try
             Dim Folder = Path.Combine(Path.GetTempPath(), "abinew" & Guid.NewGuid().ToString("N"))
             Directory.CreateDirectory(Folder)
+            Dim Gatherer = Global.Abiathar.My.MyProject.Forms.DependencyGatherer
+            Gatherer.Show()
+            Gatherer.TextFolder.Text = Path.Combine(Folder, "missing")
+            Dialogs.Answer(Sub() Gatherer.ButtonDirectory.PerformClick(), "Cancel")
+            Assert.Equal(Path.Combine(Folder, "missing"), Gatherer.TextFolder.Text)
             Dim Config = Gather(Folder, "Keen 4", True, True, 4)
             Assert.True(Editor.CreateProject(Config, Path.Combine(Folder, "New.adeps")))
             Assert.True(File.Exists(Path.Combine(Folder, "GAMEMAPS.CK4")))

@@ -62,6 +62,9 @@ Public Class ResourceTests
             Dim Gatherer = Global.Abiathar.My.MyProject.Forms.DependencyGatherer
             Gatherer.Show()
             Assert.Contains("Mine", Gatherer.ComboEpisode.Items.Cast(Of String)())
+            Gatherer.ComboEpisode.SelectedItem = "Mine"
+            Gatherer.ButtonFind.PerformClick()
+            Assert.Equal("", Gatherer.ComboGamemaps.Text)
             Gatherer.Close()
         Finally
             Finish()
